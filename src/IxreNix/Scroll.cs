@@ -1,0 +1,10 @@
+namespace IxreNix
+{
+    public class Scroll : Item
+    {
+        public Scroll()
+        {
+
+        }
+    }
+}

@@ -1,6 +1,6 @@
 Namespace DungeonMaster
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Public Class StairForm
+Partial Public Class StairForm
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.

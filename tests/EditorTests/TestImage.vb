@@ -115,7 +115,7 @@ Public Module TestImage
             data(ComboDataStart + i) = &HE0 Or tiles(i)
         Next
         Dim patterns()() As Byte = { _
-            New Byte() {1, 1, 1, 0, 1, 1, 1}, New Byte() {0, 1, 1, 1, 1, 1, 0}, New Byte() {1, 0, 1, 1, 1, 0, 1}, _
+            New Byte() {1, 1, 1, 8, 1, 1, 1}, New Byte() {0, 1, 1, 1, 1, 1, 0}, New Byte() {1, 0, 1, 1, 1, 0, 1}, _
             New Byte() {1, 1, 6, 6, 6, 1, 1}, New Byte() {1, 2, 1, 1, 1, 3, 1}, New Byte() {1, 1, 1, 4, 1, 1, 1}, _
             New Byte() {5, 5, 1, 1, 1, 5, 5}, New Byte() {1, 0, 0, 1, 0, 0, 1}, New Byte() {0, 0, 1, 1, 1, 0, 0}, _
             New Byte() {1, 1, 0, 0, 0, 1, 1}, New Byte() {6, 6, 6, 1, 6, 6, 6}, New Byte() {1, 6, 1, 6, 1, 6, 1}, _
@@ -153,8 +153,8 @@ Public Module TestImage
     End Function
 
     ''' <summary>
-    ''' 64 layouts of 12 combo indexes: layout 0 is all floor, layout 1 floor with one block in the
-    ''' middle (combo 16 in column 5), the rest mix combos 16 to 79 of tables 1 to 4.
+    ''' 64 layouts of 12 combo indexes: layout 0 is all floor, layout 1 floor with the pushable block
+    ''' (tile 8) in the middle (combo 16 in column 5), the rest mix combos 16 to 79 of tables 1 to 4.
     ''' </summary>
     Private Sub WriteLayouts(ByVal data() As Byte)
         For layout As Integer = 0 To 63

@@ -57,6 +57,17 @@ Public Class BetterDragger
 
 #Region " Methods "
 
+    'Start dragging from the grabbed cell
+    Private Sub control_MouseDown(ByVal sender As Object, _
+            ByVal e As System.Windows.Forms.MouseEventArgs) _
+            Handles _dragControl.MouseDown
+
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then
+            startPosition = New System.Drawing.Point(e.X \ _gridSize, e.Y \ _gridSize)
+            dragging = True
+        End If
+    End Sub
+
     Private Sub control_MouseMove(ByVal sender As Object, _
             ByVal e As System.Windows.Forms.MouseEventArgs) _
             Handles _dragControl.MouseMove

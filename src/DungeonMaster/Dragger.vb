@@ -63,6 +63,13 @@ Namespace DungeonMaster
             End Set
         End Property
 
+        Private Sub _Control_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _Control.MouseDown
+            If e.Button = MouseButtons.Left Then
+                DragStart = e.Location
+                BaseLocation = _Control.Location
+            End If
+        End Sub
+
         Private Sub _Control_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _Control.MouseMove
 
             If e.Button = MouseButtons.Left Then

@@ -51,10 +51,14 @@ Public Class ImgToggler
     End Sub
 
 #End Region
-    Public ReadOnly Property StateCount() As Integer
+    Public Property StateCount() As Integer
         Get
             Return _StateCount
         End Get
+        Set(ByVal Value As Integer)
+            _StateCount = Value
+            Me.Image = _Source
+        End Set
     End Property
 
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -72,10 +76,16 @@ Public Class ImgToggler
 
     End Sub
 
-    Public ReadOnly Property Image() As Image
+    Public Property Image() As Image
         Get
             Return _Source
         End Get
+        Set(ByVal Value As Image)
+            ' One frame is the strip's width divided by the state count, known once both are set.
+            _Source = Value
+            If _Source IsNot Nothing AndAlso _StateCount > 0 Then _ImageSize = New Size(_Source.Width \ _StateCount, _Source.Height)
+            DrawState()
+        End Set
     End Property
 
 

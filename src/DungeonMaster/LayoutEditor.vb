@@ -135,6 +135,13 @@ Public Class LayoutEditor
     End Sub
 
 
+    Private Sub LayoutDisplay_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' The clicked 16-pixel column of the layout takes the combo picked from the palette.
+        Dim layout As Rom.RoomLayout = _rom(_layoutIndex)
+        layout(e.X \ 16) = CByte(_selectedCombo)
+        Me.RenderLayout()
+    End Sub
+
     Private Sub comboPalette_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles comboPalette.MouseDown
         ' Integer division gives the clicked column. X = 40 on the page starting at 64 selects
         ' combo 66.

@@ -176,6 +176,22 @@ Public Class Rom
             _Rom = ROM
         End Sub
         ''' <summary>
+        ''' Looks column by column for the pushable block, tile 8 (a block, as MMColors shows it),
+        ''' and gives its column (0-11) and row (0-6). Without one, location is left as it is.
+        ''' </summary>
+        Public Function TryGetPushableBlockLocation(ByRef location As System.Drawing.Point) As Boolean
+            For i As Integer = 0 To 11
+                Dim bCombo As Byte() = Combo(i)
+                For j As Integer = 0 To 6
+                    If bCombo(j) = 8 Then
+                        location = New System.Drawing.Point(i, j)
+                        Return True
+                    End If
+                Next
+            Next
+            Return False
+        End Function
+        ''' <summary>
         ''' palette picks the 16-pixel row of bSrcTiles and each tile value picks the 16-pixel
         ''' column. For example, tile 5 with palette 2 is copied from (80, 32). The room covers 192
         ''' by 112 pixels starting at output.

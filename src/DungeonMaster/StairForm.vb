@@ -173,7 +173,9 @@ Public Class StairForm
 
             ' In an item room the second entrance is set to the cell just dragged.
             If _data.IsItemRoom Then
-                With _data.Enterance2
+                ' Enterance2 returns a view of the descriptor's byte, so setting a copy writes it.
+                Dim enterance2 As PointB = _data.Enterance2
+                With enterance2
                     .X = p.X
                     .Y = p.Y
                 End With

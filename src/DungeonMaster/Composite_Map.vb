@@ -267,7 +267,7 @@ Namespace DungeonMaster
 
             For index As Integer = 0 To 9
 
-                Dim stair As PointB = currentLevel.Stairs(index)
+                Dim stair As PointB = currentLevel.StairCaseDataRoom(index)
 
                 ' A value of 128 or more (&HFF marks a free slot) hides the icon. Otherwise the
                 ' icon is moved to its grid cell, 8 pixels per cell.
@@ -319,7 +319,7 @@ Namespace DungeonMaster
         Private Sub OnAddItemClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu.AddButtonClicked
 
             For index As Integer = 0 To 9
-                Dim stair As PointB = currentLevel.Stairs(index)
+                Dim stair As PointB = currentLevel.StairCaseDataRoom(index)
                 If stair.Value = &HFF Then
                     stair.X = clickedMapLocation.X
                     stair.Y = clickedMapLocation.Y
@@ -340,7 +340,7 @@ Namespace DungeonMaster
         ''' </summary>
         Private Sub OnRemoveItemClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles stairMenu.RemoveButtonClicked
             If clickedStairsIndex = -1 Then Exit Sub
-            Dim stair As PointB = currentLevel.Stairs(clickedStairsIndex)
+            Dim stair As PointB = currentLevel.StairCaseDataRoom(clickedStairsIndex)
             stair.Value = &HFF
             stairIcons(clickedStairsIndex).Visible = False
             clickedStairsIndex = -1
@@ -348,7 +348,7 @@ Namespace DungeonMaster
 
         Private Sub OnEditItemClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles stairMenu.EditButtonClicked
             If clickedStairsIndex = -1 Then Exit Sub
-            Dim stair As PointB = currentLevel.Stairs(clickedStairsIndex)
+            Dim stair As PointB = currentLevel.StairCaseDataRoom(clickedStairsIndex)
             Dim screen As Rom.Scrn = _Rom.Screen(_underworldMapIndex, stair.Value)
             Dim data As Rom.StairDescriptor = screen.ToStairDescriptor
             Dim args As New EditStairDataEventArgs(clickedStairsIndex, data)
@@ -356,7 +356,7 @@ Namespace DungeonMaster
         End Sub
 
         Private Sub OnDoubleClickStairIcon(ByVal sender As Object, ByVal e As System.EventArgs)
-            Dim stair As PointB = currentLevel.Stairs(DirectCast(sender, CompositeMapStairIcon).StairIndex)
+            Dim stair As PointB = currentLevel.StairCaseDataRoom(DirectCast(sender, CompositeMapStairIcon).StairIndex)
             Dim screen As Rom.Scrn = _Rom.Screen(_underworldMapIndex, stair.Value)
             Dim data As Rom.StairDescriptor = screen.ToStairDescriptor
             Dim args As New EditStairDataEventArgs(clickedStairsIndex, data)
@@ -374,7 +374,7 @@ Namespace DungeonMaster
         ''' </summary>
         Private Sub OnDragStairItem(ByVal sender As Object, ByVal e As System.EventArgs)
             Dim icon As CompositeMapStairIcon = CType(sender, CompositeMapStairIcon)
-            Dim stair As PointB = currentLevel.Stairs(icon.StairIndex)
+            Dim stair As PointB = currentLevel.StairCaseDataRoom(icon.StairIndex)
             stair.X = icon.MapLocation.X
             stair.Y = icon.MapLocation.Y
         End Sub

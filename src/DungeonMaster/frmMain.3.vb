@@ -676,7 +676,7 @@ Partial Public Class frmMain
         mm.MapIndex = currentUnderworldMap
         For X As Integer = 0 To 15
             For Y As Integer = 0 To 7
-                If CompositeMap.GetMapData(X, Y) = CompositeMapRoomType.Point_Of_Interest Then
+                If CompositeMap.GetMapData(X, Y) = CompositeMap.mapValues.currentLevel Then
                     Dim roomScreen As Rom.Scrn = CurrentRom.Screen(currentUnderworldMap, X + Y * 16)
                     mm.DrawScreen(roomScreen, X + CurrentLevel.MapOffset, Y)
                 End If

@@ -7,7 +7,6 @@ namespace IxreNix
     using System.Reflection;
     using System.Text;
     using Android.Util;
-    using OblelinGameLibrary;
     using SQLite;
 
     /// <summary>

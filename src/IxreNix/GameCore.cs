@@ -4,7 +4,6 @@ using System.Linq;
 using Microsoft.Xna.Framework.Graphics;
 using Android.Content.Res;
 using Microsoft.Xna.Framework;
-using OblelinGameLibrary;
 
 namespace IxreNix
 {
@@ -254,13 +253,13 @@ namespace IxreNix
 				
 				case Inteligence.cretin:
 					// A new path step is chosen only once the previous move has finished.
-					if (e.board.moveStatus == Movement.NoMovement) {
+					if (e.board.moveStatus == Movement.Idle) {
 						e.board.moveStatus = BoardPathFinder.Cretin (e.board);
 					}
 					break;//cretin
 				
 				case Inteligence.smart:
-					if (e.board.moveStatus == Movement.NoMovement) {
+					if (e.board.moveStatus == Movement.Idle) {
 						e.board.moveStatus = BoardPathFinder.Smart (e.board);
 					}
 					break;//smart
@@ -320,7 +319,7 @@ namespace IxreNix
 				// openables are hit along the player.Arrow direction.
 				if (openable.type == OpenableType.Chest) {
 					var mov = player.board.InFront (openable.board);
-					if (mov != Movement.NoMovement) {
+					if (mov != Movement.Idle) {
 						player.board.frameMoveStatus = mov;
 						canHit = true;
 						//playSound

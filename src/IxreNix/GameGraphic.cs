@@ -1,7 +1,3 @@
-using Android.App;
-using Android.Content;
-using Android.Content.Res;
-using Android.Graphics;
 using System;
 using System.IO;
 using System.Linq;

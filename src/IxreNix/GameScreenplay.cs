@@ -19,6 +19,6 @@ namespace IxreNix
 			gameStatus = GameScreenplayStatus.Init;	
 		}
 
-		public abstract void FSMTransitions(object[] parameters);
+		public abstract void FSMTransitions(params object[] parameters);
 	}
 }

@@ -1,5 +1,3 @@
-using OblelinGameLibrary;
-
 namespace IxreNix
 {
 	public class GameScreenplayDungeonMaster : GameScreenplay
@@ -60,7 +58,7 @@ namespace IxreNix
 		/// parameters must hold exactly 11 entries in this order and with these boxed types; a
 		/// wrong type throws InvalidCastException on unboxing.
 		/// </summary>
-		public override void FSMTransitions(object[] parameters)
+		public override void FSMTransitions(params object[] parameters)
 		{
 			int itemMenu = (int)parameters[0];
 			bool lore = (bool)parameters[1];

@@ -1,5 +1,3 @@
-using OblelinGameLibrary;
-
 namespace IxreNix
 {
 	/// <summary>
@@ -15,7 +13,7 @@ namespace IxreNix
 		/// <summary>
 		/// Reads only the menu choice at index 0.
 		/// </summary>
-		public override void FSMTransitions(object[] parameters)
+		public override void FSMTransitions(params object[] parameters)
 		{
 			menuStatus = (int)parameters[0];
 			GameScreenplayStatus status = gameStatus;

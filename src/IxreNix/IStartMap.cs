@@ -1,5 +1,3 @@
-using LandeLix;
-
 namespace IxreNix
 {
     /// <summary>

@@ -1,9 +1,3 @@
-using Android.App;
-using Android.Content;
-using Android.OS;
-using Android.Runtime;
-using Android.Views;
-using Android.Widget;
 using System;
 
 namespace IxreNix
@@ -25,6 +19,8 @@ namespace IxreNix
             {
                 case eItemType.Potion:
                     return GeneratePotion((int)item, p);
+                case eItemType.Amulet:
+                    return GenerateAmulet((int)item, p);
                 case eItemType.Ring:
                     return GenerateRing((int)item, p);
                 case eItemType.Weapon:

@@ -22,8 +22,8 @@ namespace IxreNix
         /// Keys are kept apart from everything else; the lists are filtered again on each read, so
         /// changes to them do not affect inventory.
         /// </summary>
-        public List<Item> keys { get => inventory.FindAll(l => l.itemType.ItemTypeID == (int)eItemType.Keys); }
-        public List<Item> items { get => inventory.FindAll(l => l.itemType.ItemTypeID != (int)eItemType.Keys); }
+        public List<Item> keys { get => inventory.FindAll(l => l.itemType.ItemTypeID == (int)eItemType.Key); }
+        public List<Item> items { get => inventory.FindAll(l => l.itemType.ItemTypeID != (int)eItemType.Key); }
         public List<Item> usableItems { get => items.FindAll(l=>l.itemType.IsUsable); }
         /// <summary>
         /// Anything not usable counts as equipment here, including item types Equip does not place

@@ -1,5 +1,3 @@
-using OblelinGameLibrary;
-
 namespace IxreNix
 {
     /// <summary>

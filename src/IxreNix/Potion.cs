@@ -1,15 +1,5 @@
 namespace IxreNix
 {
-    public enum MagicEffect
-    {
-        None,
-        HP,
-        MP,
-        MaxHP,
-        AC,
-        Gold,
-        Item
-    }
     /// <summary>
     /// A potion carries a point amount and an effect; Player.UsePotion chooses the stat by item id,
     /// not by Effect.

@@ -1,10 +1,6 @@
 using System;
 using System.Collections.Generic;
-using Android.Content.Res;
 using System.Xml.Serialization;
-using Android.App;
-using Android.Content;
-using Android.Widget;
 
 namespace IxreNix
 {

@@ -1,9 +1,5 @@
 using System;
 using System.Xml.Serialization;
-using Android.Graphics;
-using Android.Content;
-using Android.Widget;
-using Android.App;
 
 namespace IxreNix
 {

@@ -83,7 +83,10 @@ namespace IxreNix
         RedMagicPotion = 56,
         YellowMagicPotion = 57,
         PurpleMagicPotion = 58,
-        WhiteLifePotion = 59
+        WhiteLifePotion = 59,
+
+        //carried
+        MoveBag = 60
 
     }
 }

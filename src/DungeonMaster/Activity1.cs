@@ -2,10 +2,8 @@ using Android.App;
 using Android.Content;
 using Android.Runtime;
 using Android.Views;
-using Android.Widget;
 using Android.OS;
 using Microsoft.Xna.Framework;
-using Android.Media;
 using System.Threading;
 using Android.Content.PM;
 

@@ -4,14 +4,11 @@ using System.Linq;
 using Microsoft.Xna.Framework;
 using Microsoft.Xna.Framework.Audio;
 using Microsoft.Xna.Framework.Content;
-using Microsoft.Xna.Framework.GamerServices;
 using Microsoft.Xna.Framework.Graphics;
 using Microsoft.Xna.Framework.Input;
 using Microsoft.Xna.Framework.Input.Touch;
 using LandeLix;
 using IxreNix;
-using OblelinDataBaseLibrary;
-using OblelinGameLibraryMono;
 
 using Android.App;
 using Android.Content;
@@ -21,7 +18,6 @@ using Android.OS;
 using Android.Runtime;
 using Android.Util;
 using Android.Views;
-using Android.Widget;
 using Android.Net;
 
 namespace DungeonMaster

@@ -194,7 +194,7 @@ namespace LandeLix
 
       foreach (var item in lMenuItem)
       {
-        var color = item.Active ? eMSXColor.white : eMSXColor.grey;
+        var color = item.Active ? eMSXColor.white : eMSXColor.gray;
         // Each box is bordered 20 wide by 2 high, with the label one cell inside.
         bordertype.Draw(new Pair<int, int>(item.rectangleType.Left, item.rectangleType.Top), new Pair<int, int>(20, 2), true, color, false);
         teletype.DrawStringGrid(item.itemName, new Vector2(item.rectangleType.Left + 1, item.rectangleType.Top + 1), 1, color, false);

@@ -5,7 +5,6 @@ using Microsoft.Xna.Framework.Graphics;
 using Microsoft.Xna.Framework.Content;
 using Microsoft.Xna.Framework.Input.Touch;
 using IxreNix;
-using LandeLix.UISystem;
 
 namespace LandeLix
 {

@@ -46,7 +46,7 @@ namespace LandeLix
 			}
 		}
 
-		public void DrawStringGrid(string content,Vector2 position,int size,eMSXColor color,bool transp=false)
+		public void DrawStringGrid(string content,Vector2 position,int size,eMSXColor color=eMSXColor.white,bool transp=false)
 		{
 			position = new Vector2(position.X * 16, position.Y*16);
 			DrawString(content, position,size,color,transp);

@@ -1,0 +1,106 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+Imports DungeonMaster
+
+' Windows Forms under Mono wants one form-driving test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Namespace EditorTests
+''' <summary>
+''' The editor's start: Program.Main loads dmsettings.xml from the application-data folder, shows
+''' the main window and saves the settings when it closes. Each test gets its own folder.
+''' </summary>
+Public Class StartTests
+    Implements IDisposable
+
+    Private ReadOnly configFolder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Private ReadOnly savedConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+
+    Public Sub New()
+        Directory.CreateDirectory(configFolder)
+        ' Mono takes the application-data folder from XDG_CONFIG_HOME.
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", configFolder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", savedConfigHome)
+        Program.DismissWarning()
+        Directory.Delete(configFolder, True)
+    End Sub
+
+    Private ReadOnly Property SettingsFile() As String
+        Get
+            Return Path.Combine(configFolder, "dmsettings.xml")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Runs Program.Main on a thread of its own. When its main window first idles, look gets the
+    ''' window, which is then closed the way a user closes it, so Main returns.
+    ''' </summary>
+    Private Shared Sub RunProgram(ByVal look As Action(Of frmMain))
+        Dim failure As ExceptionDispatchInfo = Nothing
+        Dim ui As New Thread(
+            Sub()
+                Dim onIdle As EventHandler = Nothing
+                onIdle = Sub(sender, e)
+                             RemoveHandler Application.Idle, onIdle
+                             Dim main As frmMain = Application.OpenForms.OfType(Of frmMain)().Single()
+                             Try
+                                 look(main)
+                             Catch ex As Exception
+                                 failure = ExceptionDispatchInfo.Capture(ex)
+                             End Try
+                             main.Close()
+                         End Sub
+                AddHandler Application.Idle, onIdle
+                Program.Main()
+            End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        Assert.True(ui.Join(TimeSpan.FromMinutes(2)), "the editor's window did not close")
+        If failure IsNot Nothing Then failure.Throw()
+    End Sub
+
+    <Fact>
+    Public Sub StartShowsTheMainWindowAndClosingSavesTheSettings()
+        RunProgram(Sub(main)
+                       Assert.True(main.Visible)
+                       Assert.True(main.ToolStrip1.Visible)
+                       Assert.True(main.btnOpen.Visible)
+                       Assert.True(main.CompositeMap.Visible)
+                       Assert.True(main.picRoom.Visible)
+                       Assert.True(main.SplashLogo.Visible)
+                       Assert.Equal(0, main.SplashLogo.Parent.Controls.GetChildIndex(main.SplashLogo))
+                       Assert.True(main.btnAutomaticLevelLoad.Checked)
+                       Assert.False(main.WarningButton.Available)
+                   End Sub)
+
+        Assert.Contains("<AutomaticLevelLoad>true</AutomaticLevelLoad>", File.ReadAllText(SettingsFile))
+    End Sub
+
+    <Fact>
+    Public Sub SavedSettingsAreLoadedAtStart()
+        File.WriteAllText(SettingsFile, "<?xml version=""1.0""?><Settings><AutomaticLevelLoad>false</AutomaticLevelLoad></Settings>")
+
+        RunProgram(Sub(main) Assert.False(main.btnAutomaticLevelLoad.Checked))
+
+        Assert.Contains("<AutomaticLevelLoad>false</AutomaticLevelLoad>", File.ReadAllText(SettingsFile))
+    End Sub
+
+    <Fact>
+    Public Sub CorruptSettingsGiveTheWarningAndDefaults()
+        File.WriteAllText(SettingsFile, "<Settings><AutomaticLevelLoad>")
+
+        RunProgram(Sub(main)
+                       Assert.True(main.WarningButton.Available)
+                       Assert.True(main.btnAutomaticLevelLoad.Checked)
+                   End Sub)
+
+        Assert.Equal("An error occured when loading your settings. The file may have been corrupt.", Program.WarningText)
+        Assert.Contains("<AutomaticLevelLoad>true</AutomaticLevelLoad>", File.ReadAllText(SettingsFile))
+    End Sub
+End Class
+End Namespace

@@ -304,6 +304,7 @@ Namespace DungeonMaster
         Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
 
             MyBase.OnMouseDown(e)
+            mapLocationUnderMouse = New Point(e.X \ 8, e.Y \ 8)
             ' Only the left button changes the selection, so a right click opens the menu without
             ' moving it.
             If e.Button = Windows.Forms.MouseButtons.Left Then
@@ -667,6 +668,7 @@ Namespace DungeonMaster
         Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
 
             MyBase.OnMouseUp(e)
+            dragging = False
 
         End Sub
 

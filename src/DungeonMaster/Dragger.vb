@@ -122,7 +122,7 @@ Namespace DungeonMaster
             End Set
         End Property
 
-        Private _ScrollX As Boolean
+        Private _ScrollX As Boolean = True
 
         Public Property ScrollX() As Boolean
             Get
@@ -136,7 +136,7 @@ Namespace DungeonMaster
             End Set
         End Property
 
-        Private _ScrollY As Boolean
+        Private _ScrollY As Boolean = True
 
         Public Property ScrollY() As Boolean
             Get

@@ -296,7 +296,7 @@ Namespace DungeonMaster
                 Items.CopyTo(NewDataSet, 0)
                 NewDataSet(Items.Length) = Item
                 AddHandler Item.SizeChanged, AddressOf Me.SizeChanged
-                Size += 3 + Item.Length
+                Size += 3 + Item.DataLength
                 Items = NewDataSet
             End Sub
 
@@ -309,7 +309,7 @@ Namespace DungeonMaster
                     If Item Is Items(i) Then RemoveIndex = i
                 Next
                 If RemoveIndex = -1 Then Throw New ArgumentException("MapItem is not contained in the LevelMap", "Item")
-                Size -= 3 + Items(RemoveIndex).Length
+                Size -= 3 + Items(RemoveIndex).DataLength
                 RemoveHandler Item.SizeChanged, AddressOf Me.SizeChanged
                 Array.Copy(Items, 0, NewDataSet, 0, RemoveIndex)
                 Array.Copy(Items, RemoveIndex + 1, NewDataSet, RemoveIndex, Items.Length - RemoveIndex - 1)
@@ -320,7 +320,7 @@ Namespace DungeonMaster
                 Dim NewDataSet(Items.Length - 2) As MapItem
                 ' Index must be within 0 to Items.Length - 1.
                 If (Index < 0) Or (Index > Items.Length - 1) Then Throw New ArgumentException("Index out of bounds", "Index")
-                Size -= 3 + Items(Index).Length
+                Size -= 3 + Items(Index).DataLength
                 RemoveHandler Items(Index).SizeChanged, AddressOf Me.SizeChanged
                 Array.Copy(Items, 0, NewDataSet, 0, Index)
                 Array.Copy(Items, Index + 1, NewDataSet, Index, Items.Length - Index - 1)
@@ -368,6 +368,7 @@ Namespace DungeonMaster
             ''' </summary>
             Public Sub WriteBackToROM()
                 Dim Offset As Integer = DataOffset
+                Data(Offset) = &HFF
                 For i As Integer = 0 To Items.Length - 1
                     Data(Offset) = &H20 : Offset += 1
                     Data(Offset) = Items(i).GetPositionDescriptor() : Offset += 1

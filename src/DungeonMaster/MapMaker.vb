@@ -3,7 +3,7 @@ Imports System.Drawing.Imaging
 
 Namespace DungeonMaster
 Public Class MapMaker
-    Public Shared ReadOnly ScreenSize As Size
+    Public Shared ReadOnly ScreenSize As New Size(256, 176)
 
     Dim output As Bitmap
     Dim gOutput As Graphics

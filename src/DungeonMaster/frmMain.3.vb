@@ -453,7 +453,7 @@ Partial Public Class frmMain
 
     Private Sub EditStairData(ByVal data As Rom.StairDescriptor)
         ' Reuse the stair form unless it was closed and disposed.
-        If _StairForm Is Nothing OrElse StairForm.IsDisposed Then
+        If _StairForm Is Nothing OrElse _StairForm.IsDisposed Then
             _StairForm = New StairForm
         End If
         _StairForm.Data = data

@@ -73,6 +73,7 @@ Public Class frmMap
         Dim Disp As MapDisplay
         Dim MapItem As LevelInfo.LevelMap.MapItem = _Map.AddItem
         Disp = New MapDisplay(MapItem, Me)
+        Disp.Menu = cmnItemProps
         AddHandler Disp.Selected, AddressOf SelectedEntryChanged
         Displays.Add(Disp)
         Disp.Container.Focus()

@@ -274,6 +274,8 @@ namespace IxreNix
             bm.compactTiles = new List<List<int>>();
             bm.tiles = new List<List<int>>();
             bm.locks.Clear();
+            bm.roomTiles.Clear();
+            bm.shopTiles.Clear();
             while(!sr.EndOfStream)
             {
                 // Everything after the first '#' is a comment. A line that holds only a field

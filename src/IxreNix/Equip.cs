@@ -54,9 +54,9 @@ namespace IxreNix
             switch ((eItemType)item.itemType.ItemTypeID)
             {
                 case eItemType.Armor:
-                    // Armor replaces the current body piece only when its Defense is lower, so
-                    // among several armors the lowest Defense ends up equipped.
-                    if (Body == null || Body.Defense > ((Armor)item).Defense)
+                    // Armor replaces the current body piece only when its Defense is higher, so
+                    // the strongest armor ends up equipped; ties keep the earlier one.
+                    if (Body == null || Body.Defense < ((Armor)item).Defense)
                         allEquip[(int)eEquip.Body] = Body = (Armor)item;
                     break;
                 case eItemType.Weapon:
@@ -67,8 +67,8 @@ namespace IxreNix
                     break;
                 case eItemType.Shield:
                     // As with armor, a shield replaces the current one only when its Defense is
-                    // lower.
-                    if (LeftHand == null || LeftHand.Defense > ((Shield)item).Defense)
+                    // higher.
+                    if (LeftHand == null || LeftHand.Defense < ((Shield)item).Defense)
                         allEquip[(int)eEquip.LeftHand] = LeftHand = (Shield)item;
                     break;
             }

@@ -663,9 +663,9 @@ namespace IxreNix
 					break;
 				case GameScreenplayStatus.CombatMenu:
 					gameCore.player.board.target.Clear();
-					// Item2 of the front cell is used as the index into enemies, so it must point
-					// at a live entry.
-					Enemy enemyCheckAt = gameCore.enemies[gameCore.player.board.Surroundings[(int)MDirection.Front].Item2];
+					// Item2 of the front cell is the index into bosses or enemies, by its type.
+					var front = gameCore.player.board.Surroundings[(int)MDirection.Front];
+					Enemy enemyCheckAt = front.Item1 == BoardElementType.Boss ? gameCore.bosses[front.Item2] : gameCore.enemies[front.Item2];
 					gameCore.player.board.SetFrontPosition(enemyCheckAt.board);
 
 					// Turns the hero toward the enemy; a stopped enemy keeps its own facing.

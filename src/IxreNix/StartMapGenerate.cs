@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Linq;
 
 namespace IxreNix
 {
@@ -12,14 +13,15 @@ namespace IxreNix
         public static List<MapTransition> currentTransitions = new List<MapTransition>();
 
         /// <summary>
-        /// A maze at most width by height tiles: (width-1)/2 by (height-1)/2 cells, each cell and
-        /// the walls between them one tile.
+        /// A maze of width by height tiles: the maze of width/2 by height/2 cells, each cell and
+        /// each wall between cells one tile, cut to that size. GenerateRandomMap looks for its
+        /// entry and exit in rows 1 to 28, so random maps are 30 rows high.
         /// </summary>
         public static List<List<int>> StartMap(int width, int height)
         {
             BoardMapGenerator generator = new BoardMapGenerator();
-            generator.Generate((width - 1) / 2, (height - 1) / 2);
-            currentTileset = generator.maze;
+            generator.Generate(width / 2, height / 2);
+            currentTileset = generator.maze.Take(height).Select(row => row.Take(width).ToList()).ToList();
             return currentTileset;
         }
     }

@@ -217,7 +217,7 @@ Partial Public Class frmMain
         Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btnOpen, Me.btnSave, Me.btnSaveAndPlay, Me.toolStripSeparator, Me.PrintToolStripButton, Me.ToolStripSeparator1, Me.ToolStripDropDownButton1, Me.ToolStripDropDownButton2, Me.ToolStripSeparator2, Me.ToolStripButton1, Me.btnEditLayout, Me.btnViewMap, Me.ToolStripSeparator3, Me.BtnToggleExpand, Me.ToolStripSeparator4, Me.btnHelp, Me.ToolStripButton2, Me.WarningButton})
         Me.ToolStrip1.Location = New System.Drawing.Point(0, 0)
         Me.ToolStrip1.Name = "ToolStrip1"
-        Me.ToolStrip1.Size = New System.Drawing.Size(560, 25)
+        Me.ToolStrip1.Size = New System.Drawing.Size(976, 25)
         Me.ToolStrip1.TabIndex = 0
         Me.ToolStrip1.Text = "ToolStrip1"
         '
@@ -241,7 +241,8 @@ Partial Public Class frmMain
         Me.btnSaveAndPlay.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
         Me.btnSaveAndPlay.Enabled = False
         Me.btnSaveAndPlay.Name = "btnSaveAndPlay"
-        Me.btnSaveAndPlay.Text = "Save and play"
+        Me.btnSaveAndPlay.Text = "Play"
+        Me.btnSaveAndPlay.ToolTipText = "Save, then open the image in the emulator"
         '
         'toolStripSeparator
         '
@@ -252,7 +253,7 @@ Partial Public Class frmMain
         Me.PrintToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
         Me.PrintToolStripButton.Enabled = False
         Me.PrintToolStripButton.Name = "PrintToolStripButton"
-        Me.PrintToolStripButton.Text = "Clear screen"
+        Me.PrintToolStripButton.Text = "Clear"
         Me.PrintToolStripButton.ToolTipText = "Clear the selected screen (Delete)"
         '
         'ToolStripSeparator1
@@ -411,14 +412,16 @@ Partial Public Class frmMain
         Me.btnEditLayout.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
         Me.btnEditLayout.Enabled = False
         Me.btnEditLayout.Name = "btnEditLayout"
-        Me.btnEditLayout.Text = "Edit layout"
+        Me.btnEditLayout.Text = "Layout"
+        Me.btnEditLayout.ToolTipText = "Edit the layout of this room"
         '
         'btnViewMap
         '
         Me.btnViewMap.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
         Me.btnViewMap.Enabled = False
         Me.btnViewMap.Name = "btnViewMap"
-        Me.btnViewMap.Text = "View map"
+        Me.btnViewMap.Text = "Map"
+        Me.btnViewMap.ToolTipText = "View the map of this level"
         '
         'ToolStripSeparator3
         '
@@ -426,6 +429,7 @@ Partial Public Class frmMain
         '
         'BtnToggleExpand
         '
+        Me.BtnToggleExpand.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
         Me.BtnToggleExpand.Name = "BtnToggleExpand"
         Me.BtnToggleExpand.Text = "More"
         Me.BtnToggleExpand.ToolTipText = "Show or hide the level data"
@@ -471,11 +475,10 @@ Partial Public Class frmMain
         '
         'lblHex
         '
-        Me.lblHex.AutoSize = True
         Me.lblHex.Font = New System.Drawing.Font("Courier New", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lblHex.Location = New System.Drawing.Point(8, 106)
         Me.lblHex.Name = "lblHex"
-        Me.lblHex.Size = New System.Drawing.Size(0, 14)
+        Me.lblHex.Size = New System.Drawing.Size(128, 14)
         Me.lblHex.TabIndex = 2
         '
         'lblLevel
@@ -532,7 +535,7 @@ Partial Public Class frmMain
         '
         Me.picEnemies.BackColor = System.Drawing.Color.Black
         Me.picEnemies.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.picEnemies.Location = New System.Drawing.Point(8, 220)
+        Me.picEnemies.Location = New System.Drawing.Point(408, 172)
         Me.picEnemies.Name = "picEnemies"
         Me.picEnemies.Size = New System.Drawing.Size(64, 32)
         Me.picEnemies.TabIndex = 8
@@ -693,7 +696,7 @@ Partial Public Class frmMain
         'chkDark
         '
         Me.chkDark.Image = CType(resources.GetObject("chkDark.Image"), System.Drawing.Image)
-        Me.chkDark.Location = New System.Drawing.Point(144, 220)
+        Me.chkDark.Location = New System.Drawing.Point(408, 36)
         Me.chkDark.Name = "chkDark"
         Me.chkDark.Size = New System.Drawing.Size(32, 32)
         Me.chkDark.StateCount = 2
@@ -702,7 +705,7 @@ Partial Public Class frmMain
         'chkBlock
         '
         Me.chkBlock.Image = CType(resources.GetObject("chkBlock.Image"), System.Drawing.Image)
-        Me.chkBlock.Location = New System.Drawing.Point(180, 220)
+        Me.chkBlock.Location = New System.Drawing.Point(444, 36)
         Me.chkBlock.Name = "chkBlock"
         Me.chkBlock.Size = New System.Drawing.Size(32, 32)
         Me.chkBlock.StateCount = 2
@@ -711,7 +714,7 @@ Partial Public Class frmMain
         'tglSound
         '
         Me.tglSound.Image = CType(resources.GetObject("tglSound.Image"), System.Drawing.Image)
-        Me.tglSound.Location = New System.Drawing.Point(216, 220)
+        Me.tglSound.Location = New System.Drawing.Point(480, 36)
         Me.tglSound.Name = "tglSound"
         Me.tglSound.Size = New System.Drawing.Size(32, 32)
         Me.tglSound.StateCount = 4
@@ -720,7 +723,7 @@ Partial Public Class frmMain
         'tglBorderPalette
         '
         Me.tglBorderPalette.Image = CType(resources.GetObject("tglBorderPalette.Image"), System.Drawing.Image)
-        Me.tglBorderPalette.Location = New System.Drawing.Point(252, 220)
+        Me.tglBorderPalette.Location = New System.Drawing.Point(516, 36)
         Me.tglBorderPalette.Name = "tglBorderPalette"
         Me.tglBorderPalette.Size = New System.Drawing.Size(32, 32)
         Me.tglBorderPalette.StateCount = 4
@@ -729,7 +732,7 @@ Partial Public Class frmMain
         'tglborderColorOld
         '
         Me.tglborderColorOld.Image = CType(resources.GetObject("tglborderColorOld.Image"), System.Drawing.Image)
-        Me.tglborderColorOld.Location = New System.Drawing.Point(252, 220)
+        Me.tglborderColorOld.Location = New System.Drawing.Point(516, 36)
         Me.tglborderColorOld.Name = "tglborderColorOld"
         Me.tglborderColorOld.Size = New System.Drawing.Size(32, 32)
         Me.tglborderColorOld.StateCount = 4
@@ -739,7 +742,7 @@ Partial Public Class frmMain
         'tglItemPos
         '
         Me.tglItemPos.Image = CType(resources.GetObject("tglItemPos.Image"), System.Drawing.Image)
-        Me.tglItemPos.Location = New System.Drawing.Point(288, 220)
+        Me.tglItemPos.Location = New System.Drawing.Point(408, 72)
         Me.tglItemPos.Name = "tglItemPos"
         Me.tglItemPos.Size = New System.Drawing.Size(32, 32)
         Me.tglItemPos.StateCount = 4
@@ -748,7 +751,7 @@ Partial Public Class frmMain
         'Label4
         '
         Me.Label4.AutoSize = True
-        Me.Label4.Location = New System.Drawing.Point(328, 224)
+        Me.Label4.Location = New System.Drawing.Point(448, 82)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(27, 13)
         Me.Label4.TabIndex = 22
@@ -759,7 +762,7 @@ Partial Public Class frmMain
         Me.picItem.BackColor = System.Drawing.Color.Black
         Me.picItem.Cursor = System.Windows.Forms.Cursors.Hand
         Me.picItem.Image = New System.Drawing.Bitmap(24, 22)
-        Me.picItem.Location = New System.Drawing.Point(362, 220)
+        Me.picItem.Location = New System.Drawing.Point(484, 77)
         Me.picItem.Name = "picItem"
         Me.picItem.Size = New System.Drawing.Size(24, 22)
         Me.picItem.TabIndex = 23
@@ -768,7 +771,7 @@ Partial Public Class frmMain
         'btnPlaceItem
         '
         Me.btnPlaceItem.AutoSize = True
-        Me.btnPlaceItem.Location = New System.Drawing.Point(328, 246)
+        Me.btnPlaceItem.Location = New System.Drawing.Point(516, 82)
         Me.btnPlaceItem.Name = "btnPlaceItem"
         Me.btnPlaceItem.Size = New System.Drawing.Size(56, 13)
         Me.btnPlaceItem.TabIndex = 24
@@ -779,7 +782,7 @@ Partial Public Class frmMain
         'OptionToggler
         '
         Me.OptionToggler.Image = CType(resources.GetObject("OptionToggler.Image"), System.Drawing.Image)
-        Me.OptionToggler.Location = New System.Drawing.Point(144, 260)
+        Me.OptionToggler.Location = New System.Drawing.Point(408, 108)
         Me.OptionToggler.Name = "OptionToggler"
         Me.OptionToggler.Size = New System.Drawing.Size(32, 32)
         Me.OptionToggler.StateCount = 8
@@ -787,15 +790,14 @@ Partial Public Class frmMain
         '
         'OptionsLabel
         '
-        Me.OptionsLabel.AutoSize = True
-        Me.OptionsLabel.Location = New System.Drawing.Point(180, 270)
+        Me.OptionsLabel.Location = New System.Drawing.Point(408, 146)
         Me.OptionsLabel.Name = "OptionsLabel"
-        Me.OptionsLabel.Size = New System.Drawing.Size(0, 13)
+        Me.OptionsLabel.Size = New System.Drawing.Size(224, 13)
         Me.OptionsLabel.TabIndex = 26
         '
         'picHiddenStair
         '
-        Me.picHiddenStair.Location = New System.Drawing.Point(368, 268)
+        Me.picHiddenStair.Location = New System.Drawing.Point(448, 116)
         Me.picHiddenStair.Name = "picHiddenStair"
         Me.picHiddenStair.Size = New System.Drawing.Size(16, 16)
         Me.picHiddenStair.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
@@ -806,7 +808,7 @@ Partial Public Class frmMain
         'itemsBox
         '
         Me.itemsBox.Image = CType(resources.GetObject("itemsBox.Image"), System.Drawing.Image)
-        Me.itemsBox.Location = New System.Drawing.Point(0, 324)
+        Me.itemsBox.Location = New System.Drawing.Point(0, 204)
         Me.itemsBox.Name = "itemsBox"
         Me.itemsBox.Size = New System.Drawing.Size(512, 16)
         Me.itemsBox.TabIndex = 28
@@ -830,9 +832,9 @@ Partial Public Class frmMain
         Me.ExtrasPanel.Controls.Add(Me.Label8)
         Me.ExtrasPanel.Controls.Add(Me.EnemyGroupToggler)
         Me.ExtrasPanel.Controls.Add(Me.BossGroupToggler)
-        Me.ExtrasPanel.Location = New System.Drawing.Point(408, 28)
+        Me.ExtrasPanel.Location = New System.Drawing.Point(680, 28)
         Me.ExtrasPanel.Name = "ExtrasPanel"
-        Me.ExtrasPanel.Size = New System.Drawing.Size(152, 312)
+        Me.ExtrasPanel.Size = New System.Drawing.Size(296, 192)
         Me.ExtrasPanel.TabIndex = 29
         '
         'PictureBox3
@@ -840,7 +842,7 @@ Partial Public Class frmMain
         Me.PictureBox3.BackColor = System.Drawing.SystemColors.ControlDark
         Me.PictureBox3.Location = New System.Drawing.Point(0, 0)
         Me.PictureBox3.Name = "PictureBox3"
-        Me.PictureBox3.Size = New System.Drawing.Size(1, 312)
+        Me.PictureBox3.Size = New System.Drawing.Size(1, 192)
         Me.PictureBox3.TabIndex = 0
         Me.PictureBox3.TabStop = False
         '
@@ -911,16 +913,16 @@ Partial Public Class frmMain
         'PictureBox1
         '
         Me.PictureBox1.BackColor = System.Drawing.SystemColors.ControlDark
-        Me.PictureBox1.Location = New System.Drawing.Point(8, 128)
+        Me.PictureBox1.Location = New System.Drawing.Point(144, 8)
         Me.PictureBox1.Name = "PictureBox1"
-        Me.PictureBox1.Size = New System.Drawing.Size(128, 1)
+        Me.PictureBox1.Size = New System.Drawing.Size(1, 116)
         Me.PictureBox1.TabIndex = 7
         Me.PictureBox1.TabStop = False
         '
         'Label3
         '
         Me.Label3.AutoSize = True
-        Me.Label3.Location = New System.Drawing.Point(8, 132)
+        Me.Label3.Location = New System.Drawing.Point(152, 8)
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(78, 13)
         Me.Label3.TabIndex = 8
@@ -930,7 +932,7 @@ Partial Public Class frmMain
         '
         Me.picSubMap.BackColor = System.Drawing.Color.FromArgb(CType(CType(252, Byte), Integer), CType(CType(152, Byte), Integer), CType(CType(156, Byte), Integer))
         Me.picSubMap.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.picSubMap.Location = New System.Drawing.Point(8, 148)
+        Me.picSubMap.Location = New System.Drawing.Point(152, 24)
         Me.picSubMap.Name = "picSubMap"
         Me.picSubMap.Size = New System.Drawing.Size(128, 64)
         Me.picSubMap.TabIndex = 9
@@ -940,7 +942,7 @@ Partial Public Class frmMain
         '
         Me.pnlSSOffset.BackColor = System.Drawing.Color.FromArgb(CType(CType(252, Byte), Integer), CType(CType(152, Byte), Integer), CType(CType(156, Byte), Integer))
         Me.pnlSSOffset.Controls.Add(Me.picSubmapOffset)
-        Me.pnlSSOffset.Location = New System.Drawing.Point(8, 216)
+        Me.pnlSSOffset.Location = New System.Drawing.Point(152, 92)
         Me.pnlSSOffset.Name = "pnlSSOffset"
         Me.pnlSSOffset.Size = New System.Drawing.Size(128, 32)
         Me.pnlSSOffset.TabIndex = 10
@@ -958,16 +960,16 @@ Partial Public Class frmMain
         'PictureBox2
         '
         Me.PictureBox2.BackColor = System.Drawing.SystemColors.ControlDark
-        Me.PictureBox2.Location = New System.Drawing.Point(8, 252)
+        Me.PictureBox2.Location = New System.Drawing.Point(8, 132)
         Me.PictureBox2.Name = "PictureBox2"
-        Me.PictureBox2.Size = New System.Drawing.Size(128, 1)
+        Me.PictureBox2.Size = New System.Drawing.Size(280, 1)
         Me.PictureBox2.TabIndex = 11
         Me.PictureBox2.TabStop = False
         '
         'Label8
         '
         Me.Label8.AutoSize = True
-        Me.Label8.Location = New System.Drawing.Point(8, 256)
+        Me.Label8.Location = New System.Drawing.Point(8, 140)
         Me.Label8.Name = "Label8"
         Me.Label8.Size = New System.Drawing.Size(114, 13)
         Me.Label8.TabIndex = 12
@@ -976,7 +978,7 @@ Partial Public Class frmMain
         'EnemyGroupToggler
         '
         Me.EnemyGroupToggler.Image = CType(resources.GetObject("EnemyGroupToggler.Image"), System.Drawing.Image)
-        Me.EnemyGroupToggler.Location = New System.Drawing.Point(8, 272)
+        Me.EnemyGroupToggler.Location = New System.Drawing.Point(8, 156)
         Me.EnemyGroupToggler.Name = "EnemyGroupToggler"
         Me.EnemyGroupToggler.Size = New System.Drawing.Size(32, 32)
         Me.EnemyGroupToggler.StateCount = 3
@@ -985,7 +987,7 @@ Partial Public Class frmMain
         'BossGroupToggler
         '
         Me.BossGroupToggler.Image = CType(resources.GetObject("BossGroupToggler.Image"), System.Drawing.Image)
-        Me.BossGroupToggler.Location = New System.Drawing.Point(44, 272)
+        Me.BossGroupToggler.Location = New System.Drawing.Point(44, 156)
         Me.BossGroupToggler.Name = "BossGroupToggler"
         Me.BossGroupToggler.Size = New System.Drawing.Size(32, 32)
         Me.BossGroupToggler.StateCount = 3
@@ -1048,7 +1050,7 @@ Partial Public Class frmMain
         Me.FileChangedPanel.Controls.Add(Me.IgnoreChangedFileButton)
         Me.FileChangedPanel.Location = New System.Drawing.Point(0, 28)
         Me.FileChangedPanel.Name = "FileChangedPanel"
-        Me.FileChangedPanel.Size = New System.Drawing.Size(408, 60)
+        Me.FileChangedPanel.Size = New System.Drawing.Size(680, 60)
         Me.FileChangedPanel.TabIndex = 30
         Me.FileChangedPanel.Visible = False
         '
@@ -1063,7 +1065,7 @@ Partial Public Class frmMain
         '
         'ReloadChangedFileButton
         '
-        Me.ReloadChangedFileButton.Location = New System.Drawing.Point(240, 28)
+        Me.ReloadChangedFileButton.Location = New System.Drawing.Point(512, 28)
         Me.ReloadChangedFileButton.Name = "ReloadChangedFileButton"
         Me.ReloadChangedFileButton.Size = New System.Drawing.Size(75, 23)
         Me.ReloadChangedFileButton.TabIndex = 1
@@ -1072,7 +1074,7 @@ Partial Public Class frmMain
         '
         'IgnoreChangedFileButton
         '
-        Me.IgnoreChangedFileButton.Location = New System.Drawing.Point(321, 28)
+        Me.IgnoreChangedFileButton.Location = New System.Drawing.Point(593, 28)
         Me.IgnoreChangedFileButton.Name = "IgnoreChangedFileButton"
         Me.IgnoreChangedFileButton.Size = New System.Drawing.Size(75, 23)
         Me.IgnoreChangedFileButton.TabIndex = 2
@@ -1085,7 +1087,7 @@ Partial Public Class frmMain
         Me.SplashLogo.Image = CType(resources.GetObject("SplashLogo.Image"), System.Drawing.Image)
         Me.SplashLogo.Location = New System.Drawing.Point(0, 28)
         Me.SplashLogo.Name = "SplashLogo"
-        Me.SplashLogo.Size = New System.Drawing.Size(408, 312)
+        Me.SplashLogo.Size = New System.Drawing.Size(680, 192)
         Me.SplashLogo.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage
         Me.SplashLogo.TabIndex = 31
         Me.SplashLogo.TabStop = False
@@ -1093,7 +1095,7 @@ Partial Public Class frmMain
         'frmMain
         '
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
-        Me.ClientSize = New System.Drawing.Size(560, 340)
+        Me.ClientSize = New System.Drawing.Size(976, 220)
         Me.Controls.Add(Me.SplashLogo)
         Me.Controls.Add(Me.FileChangedPanel)
         Me.Controls.Add(Me.ExtrasPanel)

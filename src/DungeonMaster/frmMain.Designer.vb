@@ -478,7 +478,7 @@ Partial Public Class frmMain
         Me.lblHex.Font = New System.Drawing.Font("Courier New", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lblHex.Location = New System.Drawing.Point(8, 106)
         Me.lblHex.Name = "lblHex"
-        Me.lblHex.Size = New System.Drawing.Size(128, 14)
+        Me.lblHex.Size = New System.Drawing.Size(128, 16)
         Me.lblHex.TabIndex = 2
         '
         'lblLevel
@@ -792,7 +792,7 @@ Partial Public Class frmMain
         '
         Me.OptionsLabel.Location = New System.Drawing.Point(408, 146)
         Me.OptionsLabel.Name = "OptionsLabel"
-        Me.OptionsLabel.Size = New System.Drawing.Size(224, 13)
+        Me.OptionsLabel.Size = New System.Drawing.Size(224, 16)
         Me.OptionsLabel.TabIndex = 26
         '
         'picHiddenStair

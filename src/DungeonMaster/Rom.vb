@@ -35,7 +35,7 @@ Public Class Rom
         If _MipMaps(index) Is Nothing Then
             ' One pixel per tile cell: 12 columns by 7 rows, the same grid DrawLayout renders at
             ' 16 pixels per cell.
-            Dim bReturn As New Bitmap(12, 7, System.Drawing.Imaging.PixelFormat.Format16bppRgb555)
+            Dim bReturn As New Bitmap(12, 7, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
             Dim oLayout As RoomLayout = Me(index)
             Dim Combo As Byte()
             For i As Integer = 0 To 11
@@ -831,22 +831,22 @@ Public Class Rom
     'These values will be moved to an enumeration.
     Public Function GetEnemyGroup(ByVal level As Integer) As EnemyGroup
         If (level < 1 OrElse level > 9) Then Throw New ArgumentException("An invalid level index was specified for ROM.GetEnemyGroup().", "level")
-        ' Two bytes per level, so level 1 reads at &HC012 and level 9 at &HC022. These offsets are
-        ' into RawData, not into a block.
-        Return EnemyGroupValues.ReadGroup(RawData, &HC010 + (level * 2))
+        ' Two bytes per level, so level 1 reads at &HC012 and level 9 at &HC022. These file offsets
+        ' lie inside the combo data block, which Save writes over RawData, so they are kept there.
+        Return EnemyGroupValues.ReadGroup(ComboData.Data, &HC010 + (level * 2) - ComboData.Offset)
     End Function
     Public Sub SetEnemyGroup(ByVal level As Integer, ByVal value As EnemyGroup)
         If (level < 1 OrElse level > 9) Then Throw New ArgumentException("An invalid level index was specified for ROM.SetEnemyGroup().", "level")
-        EnemyGroupValues.WriteGroup(RawData, &HC010 + (level * 2), value)
+        EnemyGroupValues.WriteGroup(ComboData.Data, &HC010 + (level * 2) - ComboData.Offset, value)
     End Sub
     Public Function GetBossGroup(ByVal level As Integer) As EnemyGroup
         If (level < 1 OrElse level > 9) Then Throw New ArgumentException("An invalid level index was specified for ROM.GetEnemyGroup().", "level")
         ' Level 1 reads at &HC026 and level 9 at &HC036.
-        Return EnemyGroupValues.ReadGroup(RawData, &HC024 + (level * 2))
+        Return EnemyGroupValues.ReadGroup(ComboData.Data, &HC024 + (level * 2) - ComboData.Offset)
     End Function
     Public Sub SetBossGroup(ByVal level As Integer, ByVal value As EnemyGroup)
         If (level < 1 OrElse level > 9) Then Throw New ArgumentException("An invalid level index was specified for ROM.SetEnemyGroup().", "level")
-        EnemyGroupValues.WriteGroup(RawData, &HC024 + (level * 2), value)
+        EnemyGroupValues.WriteGroup(ComboData.Data, &HC024 + (level * 2) - ComboData.Offset, value)
     End Sub
 
     Public ReadOnly Property Combo(ByVal Index As Integer) As Byte()

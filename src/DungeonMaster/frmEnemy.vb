@@ -141,7 +141,7 @@ Public Class frmEnemy
 		If e.X >= 0 And e.X < 8 * 16 And e.Y >= 0 And e.Y < 8 * 16 Then
 			Me._AltEnemyFlag = False
 			' The sheet is 8 cells wide: a click at (40, 20) gives 2 + 1 * 8 = 10.
-			Me._EnemyNumber = CByte(e.X \ 16 + e.Y \ 16 * 8)
+			Me._EnemyNumber = CByte(e.X \ 16 + (e.Y \ 16) * 8)
 
 			Me.DrawEnemies()
 			Me.picEnemy.Refresh()
@@ -189,11 +189,14 @@ Public Class frmEnemy
 	End Sub
 
 	Private Sub cmdDone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDone.Click
-		Me.Hide()
+		Me.Close()
 	End Sub
 
 	Private Sub Enemies_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-		' Cancelled and hidden so the form and its choice stay readable by the caller.
+		' Closing a modal window ends its loop and keeps the form (Mono leaves the other windows
+		' disabled when a modal window is only hidden). Otherwise closing is cancelled and the form
+		' hidden, so the form and its choice stay readable by the caller.
+		If Me.Modal Then Exit Sub
 		e.Cancel = True
 		Me.Hide()
 	End Sub

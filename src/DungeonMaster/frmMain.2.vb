@@ -223,8 +223,13 @@ Partial Public Class frmMain
         supressChangedDialog = True
         CurrentRom.Save()
         ' Process.Start opens the image with the program the shell associates with its extension.
+        ' Mono cannot start a file that is no program, so there the desktop's opener gets it.
         ' Saving first means that program reads the edited data.
-        Process.Start(cdgOpenROM.FileName)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", """" & cdgOpenROM.FileName & """")
+        Else
+            Process.Start(cdgOpenROM.FileName)
+        End If
     End Sub
 
 #Region "Graphics functions"
@@ -460,7 +465,7 @@ Partial Public Class frmMain
         Dim mousePos As Point = DirectCast(cmnItemList.Tag, Control).PointToClient(Control.MousePosition)
         ' Item icons sit in 20-pixel cells, 8 per row, after a 4-pixel margin. Example: a click at
         ' (47,30) gives 43\20 + (26\20)*8 = 2 + 8 = 10.
-        Dim index As Integer = (mousePos.X - 4) \ 20 + (mousePos.Y - 4) \ 20 * 8
+        Dim index As Integer = (mousePos.X - 4) \ 20 + ((mousePos.Y - 4) \ 20) * 8
         CurrentScreen.Item = CType(index, Rom.GameItem)
 
         UpdateItemPicturebox()
@@ -484,7 +489,7 @@ Partial Public Class frmMain
         ' This inverts the thumbnail cell math with a 3-pixel margin. Integer division truncates
         ' toward zero, so a click a few pixels left of or above the margin still lands in column
         ' or row 0. The range check rejects indexes outside the 64 layouts.
-        Dim index As Integer = (mousePos.X - 3) \ 25 + (mousePos.Y - 3) \ 15 * 8
+        Dim index As Integer = (mousePos.X - 3) \ 25 + ((mousePos.Y - 3) \ 15) * 8
 
         If index >= 0 AndAlso index <= 63 Then
             CurrentScreen.LayoutIndex = index

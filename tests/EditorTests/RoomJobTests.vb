@@ -1,0 +1,432 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+Imports DungeonMaster
+
+Namespace EditorTests
+''' <summary>
+''' The main window's jobs on a made-up image, each driven through frmMain's own handlers on a window
+''' that Program.Main shows. Dialogs and menus that wait for the user (file dialog, message boxes, the
+''' enemy window, the item menu) are answered by steps posted to the window's queue before they open.
+''' </summary>
+Public Class RoomJobTests
+    Implements IDisposable
+
+    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Private ReadOnly savedConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+    Private ReadOnly image As String = Path.Combine(folder, "dungeon.nes")
+    Private ReadOnly original() As Byte = TestImage.Build()
+    Private failure As ExceptionDispatchInfo
+
+    Public Sub New()
+        Directory.CreateDirectory(folder)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder)
+        File.WriteAllBytes(image, original)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", savedConfigHome)
+        Directory.Delete(folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub OpenShowsTheMapTheLevelUnderTheScreenAndWatchesTheFile()
+        RunEditor(Sub(main)
+                      Answer(main, AddressOf IsFileDialog, Sub(dialog) CType(dialog.CancelButton, Button).PerformClick())
+                      main.btnOpen.PerformClick()
+                      Assert.True(main.SplashLogo.Visible)
+                      Assert.False(main.btnSave.Enabled)
+                      Assert.Equal("", main.FileWatcher.Path)
+
+                      OpenImage(main)
+                      Assert.False(main.SplashLogo.Visible)
+                      Assert.True(main.btnSave.Enabled AndAlso main.btnSaveAndPlay.Enabled AndAlso main.ToolStripDropDownButton1.Enabled)
+                      Assert.Equal(folder, main.FileWatcher.Path.TrimEnd("/"c))
+                      Assert.Equal("dungeon.nes", main.FileWatcher.Filter)
+                      Assert.True(main.FileWatcher.EnableRaisingEvents)
+                      ' Screen 0 lies in level 2: it is loaded and drawn as the current level (white).
+                      Assert.Equal("Dungeon Master - Level 2", main.Text)
+                      Assert.Equal("Level 2", main.lblLevel.Text)
+                      Assert.Equal(11, main.CompositeMap.GetMapData(0, 0))
+                      Assert.Equal(1, main.CompositeMap.GetMapData(6, 7))
+                      Assert.Equal(0, main.CompositeMap.GetMapData(8, 0))
+                      Assert.Equal(Color.White.ToArgb(), main.CompositeMap.MapImage.GetPixel(3, 3).ToArgb())
+                      Assert.Equal(Color.Teal.ToArgb(), main.CompositeMap.MapImage.GetPixel(6 * 8 + 3, 7 * 8 + 3).ToArgb())
+                      Assert.Equal(ScreenHex(0, 0), main.lblHex.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LevelItemsLoadTheLevelAndAutomaticLoadIsKeptAcrossStarts()
+        RunEditor(Sub(main)
+                      OpenImage(main)
+                      main.btnQ1L7.PerformClick()
+                      Assert.Equal("Dungeon Master - Level 7", main.Text)
+                      Assert.Equal("Level 7", main.lblLevel.Text)
+                      Assert.Equal(1, main.CompositeMap.UnderworldMapIndex)
+                      Assert.Equal(11, main.CompositeMap.GetMapData(1, 1))
+
+                      main.btnQ2L1.PerformClick()
+                      Assert.Equal(2, main.CompositeMap.UnderworldMapIndex)
+                      Assert.Equal(11, main.CompositeMap.GetMapData(3, 2))
+                      Assert.Equal(0, main.CompositeMap.GetMapData(0, 0))
+
+                      main.btnQ1L1.PerformClick()
+                      main.btnAutomaticLevelLoad.PerformClick()
+                      Assert.False(main.btnAutomaticLevelLoad.Checked)
+                      ' Without automatic load a room of level 2 is shown and level 1 stays loaded.
+                      Click(main.CompositeMap, MouseButtons.Left, 1 * 8 + 3, 1 * 8 + 3)
+                      Assert.Equal("Dungeon Master - Level 1", main.Text)
+                      Assert.Equal(ScreenHex(0, 1 + 16), main.lblHex.Text)
+                  End Sub)
+
+        RunEditor(Sub(main) Assert.False(main.btnAutomaticLevelLoad.Checked))
+    End Sub
+
+    <Fact>
+    Public Sub ClickOnTheMapSelectsAndShowsTheRoom()
+        RunEditor(Sub(main)
+                      OpenImage(main)
+                      Click(main.CompositeMap, MouseButtons.Left, 6 * 8 + 3, 5 * 8 + 3)
+                      Assert.Equal(New Point(6, 5), main.CompositeMap.SelectedRoom)
+                      Assert.Equal("Dungeon Master - Level 1", main.Text)
+                      Assert.Equal(ScreenHex(0, TestImage.Level1BlockRoom), main.lblHex.Text)
+                      Assert.True(main.MovableBlock.Visible)
+                      Assert.Equal(New Point(5 * 16 - 8, 3 * 16 - 8), main.MovableBlock.Location)
+                      Assert.True(main.MovableBlock.Movable AndAlso main.chkBlock.BoolState)
+                      Assert.Equal(4, main.OptionToggler.State)
+                      Assert.Equal("Push block for shutter", main.OptionsLabel.Text)
+                      Assert.Equal(2, main.tglBorderPalette.State)
+
+                      Click(main.CompositeMap, MouseButtons.Left, 5 * 8 + 3, 4 * 8 + 3)
+                      ' Room (5,4) holds a key at item position 1, tile (1,1) of the room.
+                      Assert.True(main.picItemSpot.Visible)
+                      Assert.Equal(New Point(16, 16), main.picItemSpot.Location)
+                      Assert.Equal(1, main.tglItemPos.State)
+                      Assert.False(main.MovableBlock.Visible)
+
+                      Click(main.CompositeMap, MouseButtons.Left, 7 * 8 + 3, 3 * 8 + 3)
+                      Assert.True(main.chkDark.BoolState)
+                      Assert.Equal(2, main.tglSound.State)
+                      Assert.Equal(1, main.OptionToggler.State)
+                      Assert.Equal(ScreenHex(0, TestImage.Level1Boss), main.lblHex.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RoomTogglersChangeTheScreenBytes()
+        Dim room As Integer = 5 + 4 * 16
+        RunEditor(Sub(main)
+                      OpenImage(main)
+                      Click(main.CompositeMap, MouseButtons.Left, 5 * 8 + 3, 4 * 8 + 3)
+                      Click(main.picDoorRight, MouseButtons.Right, 4, 4)
+                      Click(main.picDoorTop, MouseButtons.Left, 4, 4)
+                      Click(main.chkDark, MouseButtons.Left, 4, 4)
+                      Click(main.chkBlock, MouseButtons.Left, 4, 4)
+                      Click(main.tglSound, MouseButtons.Left, 4, 4)
+                      Click(main.tglBorderPalette, MouseButtons.Left, 4, 4)
+                      Click(main.OptionToggler, MouseButtons.Left, 4, 4)
+                      Click(main.tglItemPos, MouseButtons.Left, 4, 4)
+                      Click(main.pnlCombos, MouseButtons.Left, 4, 4)
+                      Assert.Equal("Kill enemies for shutter", main.OptionsLabel.Text)
+
+                      Click(main.CompositeMap, MouseButtons.Left, 6 * 8 + 3, 5 * 8 + 3)
+                      Click(main.MovableBlock, MouseButtons.Left, 4, 4)
+                      Assert.False(main.MovableBlock.Movable)
+
+                      Click(main.CompositeMap, MouseButtons.Left, 7 * 8 + 3, 5 * 8 + 3)
+                      main.PrintToolStripButton.PerformClick()
+                      main.btnSave.PerformClick()
+                  End Sub)
+
+        Dim saved() As Byte = File.ReadAllBytes(image)
+        ' Top wall back to open, border palette 2 to 3; right door Locked1 on to Shutter, palette 1 to 2.
+        Assert.Equal(original(TestImage.ScreenByte(0, room, 0)) And &H1C Or 0 << 5 Or 3, CInt(saved(TestImage.ScreenByte(0, room, 0))))
+        Assert.Equal(original(TestImage.ScreenByte(0, room, 1)) And &HE0 Or 7 << 2 Or 2, CInt(saved(TestImage.ScreenByte(0, room, 1))))
+        Assert.Equal(original(TestImage.ScreenByte(0, room, 3)) Or &H40, CInt(saved(TestImage.ScreenByte(0, room, 3))))
+        ' Dark, sound 1, the key kept; item position 2, options 1.
+        Assert.Equal(&H80 Or 1 << 5 Or 25, CInt(saved(TestImage.ScreenByte(0, room, 4))))
+        Assert.Equal(2 << 4 Or 1, CInt(saved(TestImage.ScreenByte(0, room, 5))))
+        Assert.Equal(original(TestImage.ScreenByte(0, TestImage.Level1BlockRoom, 3)) And Not &H40, CInt(saved(TestImage.ScreenByte(0, TestImage.Level1BlockRoom, 3))))
+        ' Clear screen: walls, palettes 2, no enemies, layout 0, the "no item" sword.
+        Dim cleared As Integer = 7 + 5 * 16
+        Assert.Equal(New Integer() {&H26, &H26, 0, 0, 3, 0}, Enumerable.Range(0, 6).Select(Function(plane) CInt(saved(TestImage.ScreenByte(0, cleared, plane)))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub EnemyWindowItemMenuAndLayoutMenuChangeTheScreenBytes()
+        Dim room As Integer = 5 + 4 * 16
+        RunEditor(Sub(main)
+                      OpenImage(main)
+                      Click(main.CompositeMap, MouseButtons.Left, 5 * 8 + 3, 4 * 8 + 3)
+
+                      ' Enemy 10 of the simple sheet (column 2, row 1), eight of them.
+                      Answer(main, Function(form) TypeOf form Is frmEnemy,
+                             Sub(form)
+                                 Dim enemies As frmEnemy = CType(form, frmEnemy)
+                                 Click(enemies.picSimple, MouseButtons.Left, 40, 20)
+                                 enemies.btn6.PerformClick()
+                                 enemies.cmdDone.PerformClick()
+                             End Sub)
+                      Click(main.picEnemies, MouseButtons.Left, 4, 4)
+
+                      ' The item sheet: the bow sits in the cell at (47, 30), item 10.
+                      AnswerMenu(main, main.cmnItem, main.cmnItemList, main.picItem, New Point(47, 30))
+                      Click(main.picItem, MouseButtons.Left, 4, 4)
+
+                      ' The layout sheet: 25 by 15 cells after 3 pixels, (55, 23) is layout 10.
+                      AnswerMenu(main, main.cmnItem, main.cmnItemMap, main.pnlCombos, New Point(55, 23))
+                      Click(main.pnlCombos, MouseButtons.Right, 4, 4)
+                      main.btnSave.PerformClick()
+                  End Sub)
+
+        Dim saved() As Byte = File.ReadAllBytes(image)
+        Assert.Equal(3 << 6 Or 10, CInt(saved(TestImage.ScreenByte(0, room, 2))))
+        Assert.Equal(10, saved(TestImage.ScreenByte(0, room, 3)) And &H3F)
+        Assert.Equal(10, saved(TestImage.ScreenByte(0, room, 4)) And &H1F)
+    End Sub
+
+    <Fact>
+    Public Sub LevelGroupTogglersAndItemPositionDraggerChangeTheLevelBytes()
+        RunEditor(Sub(main)
+                      OpenImage(main)
+                      main.btnQ1L1.PerformClick()
+                      Click(main.EnemyGroupToggler, MouseButtons.Left, 4, 4)
+                      Click(main.BossGroupToggler, MouseButtons.Right, 4, 4)
+                      ' Item position 1 starts on room tile (5,3) and is dragged two tiles right, one down.
+                      main.btnShowItemPositions.PerformClick()
+                      Assert.True(main.ItemPos1.Visible)
+                      Assert.Equal(New Point(5 * 16, 3 * 16), main.ItemPos1.Location)
+                      Dim grab As New MouseEventArgs(MouseButtons.Left, 1, 8, 8, 0)
+                      Raise(main.ItemPos1, "OnMouseDown", grab)
+                      Raise(main.ItemPos1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 8 + 32, 8 + 16, 0))
+                      Raise(main.ItemPos1, "OnMouseUp", grab)
+                      Assert.Equal(New Point(7 * 16, 4 * 16), main.ItemPos1.Location)
+                      main.btnSave.PerformClick()
+                  End Sub)
+
+        Dim saved() As Byte = File.ReadAllBytes(image)
+        Assert.Equal(New Byte() {&H7B, &H98}, saved.Skip(TestImage.EnemyGroupStart).Take(2).ToArray())
+        Assert.Equal(New Byte() {&HDB, &HA7}, saved.Skip(TestImage.BossGroupStart).Take(2).ToArray())
+        Assert.Equal(&H9A, CInt(saved(TestImage.FirstQuestRecords(0))))
+    End Sub
+
+    <Fact>
+    Public Sub SaveSaveAndPlayAndTheClosePrompt()
+        Dim log As String = Path.Combine(folder, "opened.log")
+        Dim stubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/emulator"))
+        Dim savedPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", stubs & Path.PathSeparator & savedPath)
+        Environment.SetEnvironmentVariable("EMULATOR_STANDIN_LOG", log)
+        Dim room As Integer = 0
+        Dim topDoor As Integer = TestImage.ScreenByte(0, room, 0)
+        Try
+            RunEditor(Sub(main)
+                          OpenImage(main)
+                          Click(main.picDoorTop, MouseButtons.Right, 4, 4)
+                          main.btnSave.PerformClick()
+                          Assert.Equal(2 << 5, File.ReadAllBytes(image)(topDoor) And &HE0)
+
+                          Click(main.picDoorTop, MouseButtons.Right, 4, 4)
+                          main.btnSaveAndPlay.PerformClick()
+                          Assert.Equal(3 << 5, File.ReadAllBytes(image)(topDoor) And &HE0)
+                          Dim waited As Stopwatch = Stopwatch.StartNew()
+                          While Not File.Exists(log) AndAlso waited.Elapsed.TotalSeconds < 10
+                              Thread.Sleep(50)
+                          End While
+                          Assert.Equal(image, File.ReadAllText(log).Trim())
+
+                          Click(main.picDoorTop, MouseButtons.Right, 4, 4)
+                          Answer(main, AddressOf IsMessageBox, Sub(box) PressButton(box, "Cancel"))
+                          main.Close()
+                          Assert.False(main.IsDisposed)
+                          Answer(main, AddressOf IsMessageBox, Sub(box) PressButton(box, "No"))
+                          main.Close()
+                          Assert.True(main.IsDisposed)
+                      End Sub)
+            Assert.Equal(3 << 5, File.ReadAllBytes(image)(topDoor) And &HE0)
+
+            RunEditor(Sub(main)
+                          OpenImage(main)
+                          Click(main.picDoorTop, MouseButtons.Right, 4, 4)
+                          Answer(main, AddressOf IsMessageBox, Sub(box) PressButton(box, "Yes"))
+                          main.Close()
+                      End Sub)
+            Assert.Equal(4 << 5, File.ReadAllBytes(image)(topDoor) And &HE0)
+        Finally
+            Environment.SetEnvironmentVariable("PATH", savedPath)
+            Environment.SetEnvironmentVariable("EMULATOR_STANDIN_LOG", Nothing)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FileChangedOutsideOffersIgnoreAndReload()
+        RunEditor(Sub(main)
+                      OpenImage(main)
+                      Dim before As String = main.lblHex.Text
+                      Dim changed() As Byte = CType(original.Clone(), Byte())
+                      changed(TestImage.ScreenByte(0, 0, 0)) = &H3
+                      File.WriteAllBytes(image, changed)
+                      WaitFor(Function() main.FileChangedPanel.Visible)
+                      ' One outside write may bring more than one change event.
+                      Pump(TimeSpan.FromMilliseconds(500))
+                      Assert.False(main.ToolStrip1.Enabled)
+                      main.IgnoreChangedFileButton.PerformClick()
+                      Assert.False(main.FileChangedPanel.Visible)
+                      Assert.True(main.ToolStrip1.Enabled)
+                      Assert.Equal(before, main.lblHex.Text)
+
+                      File.WriteAllBytes(image, changed)
+                      WaitFor(Function() main.FileChangedPanel.Visible)
+                      Pump(TimeSpan.FromMilliseconds(500))
+                      main.ReloadChangedFileButton.PerformClick()
+                      Assert.False(main.FileChangedPanel.Visible)
+                      Assert.Equal("03" & before.Substring(2), main.lblHex.Text)
+                  End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The six bytes of a screen of the built image as lblHex shows them.
+    ''' </summary>
+    Private Function ScreenHex(ByVal map As Integer, ByVal screen As Integer) As String
+        Return String.Join(" ", Enumerable.Range(0, 6).Select(Function(plane) original(TestImage.ScreenByte(map, screen, plane)).ToString("X2")))
+    End Function
+
+    Private Sub OpenImage(ByVal main As frmMain)
+        Answer(main, AddressOf IsFileDialog,
+               Sub(dialog)
+                   ' The dialog's file name box is its one editable combo box.
+                   Dim name As ComboBox = Descendants(dialog).OfType(Of ComboBox)().First(Function(box) box.GetType() Is GetType(ComboBox) AndAlso box.DropDownStyle = ComboBoxStyle.DropDown)
+                   name.Text = image
+                   CType(dialog.AcceptButton, Button).PerformClick()
+               End Sub)
+        main.btnOpen.PerformClick()
+        Assert.False(main.SplashLogo.Visible)
+    End Sub
+
+    Private Shared Function IsFileDialog(ByVal form As Form) As Boolean
+        Return TypeOf form IsNot frmMain AndAlso Descendants(form).OfType(Of ComboBox)().Any()
+    End Function
+
+    Private Shared Function IsMessageBox(ByVal form As Form) As Boolean
+        Return form.GetType().Name = "MessageBoxForm"
+    End Function
+
+    Private Shared Sub PressButton(ByVal form As Form, ByVal text As String)
+        Descendants(form).OfType(Of Button)().First(Function(button) button.Text = text).PerformClick()
+    End Sub
+
+    Private Shared Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(child) {child}.Concat(Descendants(child)))
+    End Function
+
+    ''' <summary>
+    ''' A mouse click as Windows Forms delivers it: down, click, mouse click, up.
+    ''' </summary>
+    Private Shared Sub Click(ByVal control As Control, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        Dim e As New MouseEventArgs(button, 1, x, y, 0)
+        For Each name As String In {"OnMouseDown", "OnClick", "OnMouseClick", "OnMouseUp"}
+            Raise(control, name, e)
+        Next
+    End Sub
+
+    Private Shared Sub Raise(ByVal control As Control, ByVal name As String, ByVal e As EventArgs)
+        Dim method As MethodInfo = GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {If(name = "OnClick", GetType(EventArgs), GetType(MouseEventArgs))}, Nothing)
+        Try
+            method.Invoke(control, {e})
+        Catch ex As TargetInvocationException
+            ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Posts a step that, once the next modal dialog is open (its loop pumps the window's queue),
+    ''' finds it and answers it. A failure is kept for the test and the dialog closed.
+    ''' </summary>
+    Private Sub Answer(ByVal main As Form, ByVal find As Func(Of Form, Boolean), ByVal reply As Action(Of Form))
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
+        Dim attempt As Action = Nothing
+        attempt = Sub()
+                      If main.IsDisposed OrElse main.Disposing Then Return
+                      Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(form) form.Visible AndAlso find(form))
+                      If dialog Is Nothing Then
+                          If DateTime.Now < deadline Then main.BeginInvoke(attempt)
+                          Return
+                      End If
+                      Try
+                          reply(dialog)
+                      Catch ex As Exception
+                          If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
+                          dialog.Hide()
+                      End Try
+                  End Sub
+        main.BeginInvoke(attempt)
+    End Sub
+
+    ''' <summary>
+    ''' Posts a step for the context menu the next click opens: the pointer is put on point of owner
+    ''' and the menu item clicked, then the menu closed (Mono's ContextMenu.Hide).
+    ''' </summary>
+    Private Sub AnswerMenu(ByVal main As Form, ByVal menu As ContextMenu, ByVal item As MenuItem, ByVal owner As Control, ByVal point As Point)
+        main.BeginInvoke(CType(Sub()
+                                   Try
+                                       Cursor.Position = owner.PointToScreen(point)
+                                       item.PerformClick()
+                                   Catch ex As Exception
+                                       If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
+                                   End Try
+                                   GetType(ContextMenu).GetMethod("Hide", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menu, Nothing)
+                               End Sub, Action))
+    End Sub
+
+    Private Shared Sub WaitFor(ByVal condition As Func(Of Boolean))
+        Dim waited As Stopwatch = Stopwatch.StartNew()
+        While Not condition() AndAlso waited.Elapsed.TotalSeconds < 10
+            Pump(TimeSpan.FromMilliseconds(20))
+        End While
+        Assert.True(condition())
+    End Sub
+
+    Private Shared Sub Pump(ByVal time As TimeSpan)
+        Dim waited As Stopwatch = Stopwatch.StartNew()
+        Do
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop While waited.Elapsed < time
+    End Sub
+
+    ''' <summary>
+    ''' Runs Program.Main on a thread of its own; when the main window first idles, job gets it. The
+    ''' window is then closed, a save prompt answered No.
+    ''' </summary>
+    Private Sub RunEditor(ByVal job As Action(Of frmMain))
+        failure = Nothing
+        Dim ui As New Thread(
+            Sub()
+                Dim onIdle As EventHandler = Nothing
+                onIdle = Sub(sender, e)
+                             RemoveHandler Application.Idle, onIdle
+                             Dim main As frmMain = Application.OpenForms.OfType(Of frmMain)().Single()
+                             Try
+                                 job(main)
+                             Catch ex As Exception
+                                 If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
+                             End Try
+                             If Not main.IsDisposed Then
+                                 Answer(main, AddressOf IsMessageBox, Sub(box) PressButton(box, "No"))
+                                 main.Close()
+                             End If
+                         End Sub
+                AddHandler Application.Idle, onIdle
+                Program.Main()
+            End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        Assert.True(ui.Join(TimeSpan.FromMinutes(2)), "the editor's window did not close")
+        If failure IsNot Nothing Then failure.Throw()
+    End Sub
+End Class
+End Namespace

@@ -857,9 +857,33 @@ namespace DungeonMaster
                 case GameScreenplayStatus.InitGame:
                     tileEngine.ResetTileEngine(gameCore.boardManager.map);
                     break;
+                case GameScreenplayStatus.TalkNarrator:
+                    if (gameCore.screenplay.currentLore != null) goto case GameScreenplayStatus.TalkNPC;
+                    break;
                 case GameScreenplayStatus.TalkNPC:
                     lore.SetContent(gameCore.screenplay.currentLore);
                     ShowLore();
+                    break;
+                case GameScreenplayStatus.CombatMenu:
+                    CombatMenu();
+                    break;
+                case GameScreenplayStatus.MagicMenu:
+                    MagicMenu();
+                    break;
+                case GameScreenplayStatus.WorldMenu:
+                    WorldMenu();
+                    break;
+                case GameScreenplayStatus.UseItemMenu:
+                    ItemMenuUseItem();
+                    break;
+                case GameScreenplayStatus.EquipMenu:
+                    ItemMenuEquip();
+                    break;
+                case GameScreenplayStatus.DropItemMenu:
+                    ItemMenuDrop();
+                    break;
+                case GameScreenplayStatus.PickUpMenu:
+                    ItemMenuPickUp();
                     break;
                 case GameScreenplayStatus.MapAction:
                     MapAction();
@@ -888,6 +912,7 @@ namespace DungeonMaster
                     break;
 
                 case GameScreenplayStatus.DeleteConfirm:
+                    OnlyArrow();
                     break;
             }
             gameCore.screenplay.StatusChange = false;

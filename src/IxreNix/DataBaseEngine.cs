@@ -15,7 +15,7 @@ namespace IxreNix
     /// </summary>
     public class DataBaseEngine
     {
-        protected static string pasta = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal);
+        protected static string pasta = System.Environment.GetFolderPath(System.Environment.SpecialFolder.UserProfile);
 
         //Propriedades de configuração da conexão
         protected static int conexaoID = 0;

@@ -257,7 +257,10 @@ namespace IxreNix
 					gameStatus = GameScreenplayStatus.MapAction;
 					break;
 				case GameScreenplayStatus.WorldMenu:
-					gameStatus = GameScreenplayStatus.MapAction;
+					if (itemMenu != (int)GameMenuStatus.Back)
+					{
+						TransitionWorldMenu();
+					}
 					break;
 				case GameScreenplayStatus.EquipMenu:
 					if (itemMenu != (int)GameMenuStatus.Back)
@@ -299,7 +302,14 @@ namespace IxreNix
 					gameStatus = GameScreenplayStatus.TalkNarrator;
 					break;
 				case GameScreenplayStatus.CombatMenu:
-					gameStatus = GameScreenplayStatus.Attack;
+					if (itemMenu == (int)GameMenuStatus.Yes)
+					{
+						gameStatus = GameScreenplayStatus.MagicMenu;
+					}
+					else if (itemMenu != (int)GameMenuStatus.Cancel)
+					{
+						gameStatus = GameScreenplayStatus.Attack;
+					}
 					break;
 				case GameScreenplayStatus.QuestCheckCombat:
 					gameStatus = GameScreenplayStatus.TalkNarrator;
@@ -417,6 +427,12 @@ namespace IxreNix
 				{
 					gameCore.overlayManager.ViewDrop();
 					gameCore.overlayManager.overlays.Clear();
+					return;
+				}
+				if (gameCore.overlayManager.overlays.RemoveAll(l => l.type == OverlayType.settings && !l.Active) > 0)
+				{
+					gameCore.overlayManager.overlays.Clear();
+					gameStatus = GameScreenplayStatus.WorldMenu;
 					return;
 				}
 
@@ -660,6 +676,9 @@ namespace IxreNix
 					break;
 				case GameScreenplayStatus.DropItem: //activates when comes from DropItem menu
 					gameCore.DropItem(menuStatus);
+					break;
+				case GameScreenplayStatus.Save:
+					gameCore.SavePlayer();
 					break;
 				case GameScreenplayStatus.CombatMenu:
 					gameCore.player.board.target.Clear();

@@ -43,13 +43,15 @@ namespace IxreNix
         }
 
         /// <summary>
-        /// A tap on the hero shows the data, use and drop icons.
+        /// A tap on the hero shows the data, use and drop icons, and the settings icon that opens the
+        /// world menu.
         /// </summary>
         public void GenerateOverlay()
         {
             Show(OverlayType.data, true);
             Show(OverlayType.use, true);
             Show(OverlayType.drop, true);
+            Show(OverlayType.settings, true);
         }
 
         /// <summary>

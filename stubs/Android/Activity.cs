@@ -35,7 +35,7 @@ namespace Android.App
         {
         }
 
-        public void SetContentView(View view)
+        public virtual void SetContentView(View view)
         {
             ContentView = view;
         }

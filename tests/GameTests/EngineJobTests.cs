@@ -76,13 +76,18 @@ namespace GameTests
         public void ContentLoads()
         {
             GameCore gameCore = Engine.NewGameCore();
+            int items = GameContent.itemsMetadata.Count;
 
-            Assert.NotEmpty(GameContent.classes);
+            Assert.Equal(Enumerable.Range(0, GameContent.classes.Count), GameContent.classes.Select(c => c.ClassMetadataID));
             Assert.All(GameContent.classes, c => Assert.NotEmpty(c.levels));
-            Assert.Equal(3, GameContent.openablesMetadata.Take(3).Count());
+            Assert.All(GameContent.classes, c => Assert.True(c.boardMetadata.Size.X > 0 && c.boardMetadata.Size.Y > 0));
+            Assert.Equal(new[] { 0, 1, 2 }, GameContent.openablesMetadata.Take(3).Select(o => o.OpenableMetadataID));
             Assert.True(GameGraphic.TileSize > 0);
             Assert.NotEmpty(gameCore.quests);
             Assert.Equal(GameContent.nPCsMetadata.Count, gameCore.nPCs.Count);
+
+            Engine.NewGameCore();
+            Assert.Equal(items, GameContent.itemsMetadata.Count);
         }
 
         [Fact]
@@ -147,7 +152,8 @@ namespace GameTests
         {
             GameCore gameCore = Engine.NewHeroOnMap("Fighter");
             Player hero = gameCore.player;
-            hero.MaxHP = hero.HP = 100;
+            hero.MaxHP = 100;
+            hero.HP = 100;
             Pair<int, int> origin = hero.board.worldMapPosition;
             hero.board.SetWorldAndMapPosition(new Pair<int, int>(origin.X, origin.Y + 2));
             Enemy enemy = GameContent.dEnemiesMetadata[gameCore.boardManager.map.enemies[0]].Factory();
@@ -161,7 +167,8 @@ namespace GameTests
             for (int frame = 0; frame < 1000 && gameCore.enemies.Contains(enemy); frame++)
             {
                 gameCore.UpdatePlayerSurroundings();
-                Engine.Frame(gameCore);
+                bool combatMenu = gameCore.screenplay.gameStatus == GameScreenplayStatus.CombatMenu;
+                Engine.Frame(gameCore, menu: combatMenu ? (int)GameMenuStatus.No : -1);
             }
 
             Assert.DoesNotContain(enemy, gameCore.enemies);

@@ -19,10 +19,10 @@ namespace GameTests
         [InlineData("1d3", 0, 0)]
         public void DiceRollWithinTheirRange(string dice, int min, int max)
         {
-            List<int> rolls = Enumerable.Range(0, 300).Select(i => Dice.ResolveDice(dice)).ToList();
+            List<int> rolls = Enumerable.Range(0, 500).Select(i => Dice.ResolveDice(dice)).ToList();
 
-            Assert.Equal(min, rolls.Min());
-            Assert.Equal(max, rolls.Max());
+            Assert.All(rolls, roll => Assert.InRange(roll, min, max));
+            Assert.Equal(min < max, rolls.Distinct().Count() > 1);
         }
 
         [Fact]

@@ -12,7 +12,7 @@ namespace GameTests
 {
     /// <summary>
     /// Builds the engine as Dungeon does and feeds its screenplay the screen flags, one frame a
-    /// call. The saves go to a Personal folder (HOME) of this test run.
+    /// call. The saves go to a home folder (HOME) of this test run.
     /// </summary>
     static class Engine
     {

@@ -59,7 +59,7 @@ namespace IxreNix
         public bool Proximity(BoardElementMobile b)
         {
             Rectangle r = base.Square();
-            Rectangle other = b.SquareAt();
+            Rectangle other = b.StandingSquare();
             return new Rectangle(r.X - 1, r.Y, r.Width + 2, r.Height).Intersects(other) ||
                    new Rectangle(r.X, r.Y - 1, r.Width, r.Height + 2).Intersects(other);
         }
@@ -70,7 +70,7 @@ namespace IxreNix
         public Movement InFront(BoardElementMobile b)
         {
             Rectangle r = base.Square();
-            Rectangle other = b.SquareAt();
+            Rectangle other = b.StandingSquare();
             if (new Rectangle(r.X, r.Y - 1, r.Width, 1).Intersects(other)) return Movement.Up;
             if (new Rectangle(r.X, r.Bottom, r.Width, 1).Intersects(other)) return Movement.Down;
             if (new Rectangle(r.X - 1, r.Y, 1, r.Height).Intersects(other)) return Movement.Left;
@@ -155,7 +155,7 @@ namespace IxreNix
             step = 0;
         }
 
-        private Rectangle SquareAt()
+        private Rectangle StandingSquare()
         {
             return base.Square();
         }

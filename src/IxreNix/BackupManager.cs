@@ -56,7 +56,7 @@ namespace IxreNix
 
         /// <summary>
         /// Sets the hero up from the backup, loads the hero's map and puts back its enemies,
-        /// openables and the items lying on it.
+        /// openables and the items lying on it; NPCs and bosses go where their quests place them.
         /// </summary>
         public void RestoreGame()
         {
@@ -76,6 +76,8 @@ namespace IxreNix
             gameCore.enemies = db.CarregaEnemyBackup().ConvertAll(e => RestoreEnemy(e, map.CurrentMap));
             gameCore.openables = db.CarregaOpenableBackup().ConvertAll(RestoreOpenable);
             gameCore.drops = db.CarregaItemBackup().ConvertAll(RestoreItem);
+            gameCore.ResetNPCsPositions();
+            gameCore.ResetBossesPositions();
         }
 
         private static Enemy RestoreEnemy(EnemyBackupData e, int currentMap)

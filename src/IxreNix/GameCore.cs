@@ -802,7 +802,7 @@ namespace IxreNix
 			player.board.SetWorldAndMapPosition (p);
 		}
 
-		private void ResetNPCsPositions ()
+		internal void ResetNPCsPositions ()
 		{
 			// For incomplete quests, each NPC is placed at the positions of every stage up to the
 			// current status. When several stages apply, the last one found wins.
@@ -823,7 +823,7 @@ namespace IxreNix
 
 		}
 
-		private void ResetBossesPositions ()
+		internal void ResetBossesPositions ()
 		{
 			var qs = quests.Where (quest => !quest.Complete);
 

@@ -196,6 +196,8 @@ namespace GameTests
             Assert.Equal(played.enemies.Select(e => (e.Name, e.HP, e.board.worldMapPosition.X, e.board.worldMapPosition.Y)),
                 gameCore.enemies.Select(e => (e.Name, e.HP, e.board.worldMapPosition.X, e.board.worldMapPosition.Y)));
             Assert.Equal(played.openables.Count, gameCore.openables.Count);
+            Assert.Equal(played.nPCs.Select(n => (n.board.Map, n.board.worldMapPosition.X, n.board.worldMapPosition.Y)),
+                gameCore.nPCs.Select(n => (n.board.Map, n.board.worldMapPosition.X, n.board.worldMapPosition.Y)));
         }
 
         [Fact]

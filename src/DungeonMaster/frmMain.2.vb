@@ -148,9 +148,10 @@ Partial Public Class frmMain
         CurrentRom = New Rom(cdgOpenROM.FileName)
         CompositeMap.Rom = CurrentRom
 
-        ' The watcher covers only the opened file.
-        FileWatcher.Path = System.IO.Path.GetDirectoryName(cdgOpenROM.FileName)
+        ' The watcher covers only the opened file. The filter goes first: Mono's watcher starts
+        ' when the path is set and keeps the filter it started with.
         FileWatcher.Filter = System.IO.Path.GetFileName(cdgOpenROM.FileName)
+        FileWatcher.Path = System.IO.Path.GetDirectoryName(cdgOpenROM.FileName)
 
         '**********************************
         'Below are graphics-related stuff

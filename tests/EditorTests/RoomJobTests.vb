@@ -267,6 +267,9 @@ Public Class RoomJobTests
         RunEditor(Sub(main)
                       OpenImage(main)
                       Dim before As String = main.lblHex.Text
+                      File.WriteAllText(Path.Combine(folder, "beside.txt"), "another file")
+                      Pump(TimeSpan.FromMilliseconds(500))
+                      Assert.False(main.FileChangedPanel.Visible)
                       Dim changed() As Byte = CType(original.Clone(), Byte())
                       changed(TestImage.ScreenByte(0, 0, 0)) = &H3
                       File.WriteAllBytes(image, changed)

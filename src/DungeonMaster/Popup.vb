@@ -66,6 +66,8 @@ Public Class Popup
         ' The result is the button's caption, so buttons sharing a caption cannot be told apart.
         ' Hiding rather than closing ends ShowDialog and keeps the form reusable.
         result = CType(sender, Button).Text
+        ' Mono leaves the owner disabled after a modal form that is only hidden; a result ends it.
+        Me.DialogResult = DialogResult.OK
         Me.Hide()
     End Sub
 End Class

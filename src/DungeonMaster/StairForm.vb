@@ -8,6 +8,8 @@ Public Class StairForm
     ''' control box OK is the only way out.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        ' Mono leaves the owner disabled after a modal form that is only hidden; a result ends it.
+        Me.DialogResult = DialogResult.OK
         Me.Hide()
     End Sub
     ''' <summary>

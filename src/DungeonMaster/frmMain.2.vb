@@ -581,6 +581,8 @@ Partial Public Class frmMain
             CurrentQuestIndex = 2
             currentUnderworldMap += 2
         End If
+        ' The room shown follows the level onto its underworld map.
+        CurrentScreen = CurrentRom.Screen(currentUnderworldMap, CurrentScreenIndex)
 
         ' CompositeMap counts levels from 1, while CurrentLevelIndex counts from 0.
         CompositeMap.CurrentLevelIndex = CurrentLevelIndex + 1

@@ -71,6 +71,8 @@ Public Class RoomJobTests
 
                       main.btnQ2L1.PerformClick()
                       Assert.Equal(2, main.CompositeMap.UnderworldMapIndex)
+                      ' The room view shows the selected screen of the new map.
+                      Assert.Equal(ScreenHex(2, 0), main.lblHex.Text)
                       Assert.Equal(11, main.CompositeMap.GetMapData(3, 2))
                       Assert.Equal(0, main.CompositeMap.GetMapData(0, 0))
 

@@ -37,6 +37,8 @@ Partial Public Class frmMain
 
 
     Private Sub cmnItemList_DrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles cmnItemList.DrawItem
+        ' Mono asks hidden menu items to draw too, and this one paints the whole menu.
+        If Not cmnItemList.Visible Then Exit Sub
         'Render the items image on it
         e.Graphics.DrawImageUnscaled(bItems, -1, -1)
     End Sub
@@ -47,6 +49,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub cmnItemMap_DrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles cmnItemMap.DrawItem
+        If Not cmnItemMap.Visible Then Exit Sub
         e.Graphics.DrawImageUnscaled(bMipMap, 0, 0)
     End Sub
 

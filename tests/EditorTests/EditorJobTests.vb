@@ -322,7 +322,7 @@ Public Class EditorJobTests
 
     ''' <summary>
     ''' Posts a step that waits for the next dialog find accepts to be shown, then answers it; a
-    ''' failure is kept for the test and the dialog hidden.
+    ''' failure is kept for the test and the dialog ended.
     ''' </summary>
     Private Sub Answer(ByVal main As Form, ByVal find As Func(Of Form, Boolean), ByVal reply As Action(Of Form))
         Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
@@ -337,7 +337,7 @@ Public Class EditorJobTests
                           reply(dialog)
                       Catch ex As Exception
                           If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
-                          dialog.Hide()
+                          dialog.DialogResult = DialogResult.Cancel
                       End Try
                   End Sub
         main.BeginInvoke(attempt)

@@ -75,6 +75,16 @@ Public Class EditorJobTests
     <Fact>
     Public Sub EditLayoutSetsTheClickedColumnAndRedrawsTheRoomAndItsMipMap()
         RunOnLevel1(Sub(main)
+                        ' Room (1,2) has layout 44: Cancel in the warning leaves it unedited.
+                        Click(main.CompositeMap, MouseButtons.Left, 1 * 8 + 3, 2 * 8 + 3)
+                        Dim warned As Boolean = False
+                        Answer(main, Function(form) form.GetType().Name = "MessageBoxForm",
+                               Sub(box)
+                                   warned = True
+                                   box.DialogResult = DialogResult.Cancel
+                               End Sub)
+                        main.btnEditLayout.PerformClick()
+                        Assert.True(warned)
                         ' Room (6,5) has layout 1; combo 2 is all water (tile 6), combo 0 all floor.
                         Click(main.CompositeMap, MouseButtons.Left, 6 * 8 + 3, 5 * 8 + 3)
                         Answer(main, Function(form) TypeOf form Is LayoutEditor,
@@ -189,6 +199,9 @@ Public Class EditorJobTests
                                    ' Three compressed entries of one data byte: 44 - 12 = 32 free.
                                    Assert.Equal("Free Space:  20", map.lblFreeSpace.Text)
                                    map.btnAddItem.PerformClick()
+                                   map.btnAdd.PerformClick()
+                                   map.btnSubtract.PerformClick()
+                                   Assert.Equal("Free Space:  1C", map.lblFreeSpace.Text)
                                    map.btnAdd.PerformClick()
                                    Assert.Equal("Free Space:  1B", map.lblFreeSpace.Text)
                                    ' The new entry's menu: vertical, then compressed (cut to one tile, 16 used).

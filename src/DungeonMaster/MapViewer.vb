@@ -13,7 +13,8 @@ Public Class MapViewer
         viewer.Text = "Map"
         viewer.AutoScroll = True
         viewer.picture.SizeMode = PictureBoxSizeMode.AutoSize
-        viewer.picture.Image = image
+        ' A 32-bit copy: Mono's picture box shows no 24-bit bitmap once its Graphics is gone.
+        viewer.picture.Image = New Bitmap(image)
         viewer.Controls.Add(viewer.picture)
         viewer.ClientSize = New Size(Math.Min(image.Width, 1024), Math.Min(image.Height, 768))
         viewer.Show()

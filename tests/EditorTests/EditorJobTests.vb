@@ -136,6 +136,13 @@ Public Class EditorJobTests
                         Assert.Equal(New Integer() {&H23, &H1, &H76, &H3F, 19, 0}, Enumerable.Range(0, 6).Select(Function(plane) CInt(Saved()(TestImage.ScreenByte(0, room, plane)))).ToArray())
                         Assert.Equal(room, CInt(Saved()(record + 11 + 2)))
 
+                        ' Dragged one cell right; a move after the button is up leaves it there.
+                        Drag(icon, New Point(2, 2), 8, 0)
+                        Raise(icon, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 10, 2, 0))
+                        Assert.Equal(New Point(88, 48), icon.Location)
+                        main.btnSave.PerformClick()
+                        Assert.Equal(room + 1, CInt(Saved()(record + 11 + 2)))
+
                         icon.ContextMenuStrip.Items(1).PerformClick()
                         Assert.False(icon.Visible)
                         main.btnSave.PerformClick()

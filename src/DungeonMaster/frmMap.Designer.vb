@@ -116,6 +116,7 @@ Partial Class frmMap
         '
         'frmMap
         '
+        Me.AutoScale = False
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(186, 125)
         Me.Controls.Add(Me.btnAddItem)

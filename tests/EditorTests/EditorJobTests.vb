@@ -205,6 +205,7 @@ Public Class EditorJobTests
                                    Dim map As frmMap = CType(form, frmMap)
                                    ' Three compressed entries of one data byte: 44 - 12 = 32 free.
                                    Assert.Equal("Free Space:  20", map.lblFreeSpace.Text)
+                                   Assert.Equal(New Point(3 * 16 + 1, 1 * 18 + 1), EntryAt(map, 3, 1).Location)
                                    map.btnAddItem.PerformClick()
                                    map.btnAdd.PerformClick()
                                    map.btnSubtract.PerformClick()

@@ -1,52 +1,8 @@
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
-Imports System.Runtime.ExceptionServices
-Imports System.Threading
 Imports DungeonMaster
 
 Namespace EditorTests
-''' <summary>
-''' Steps a test takes on the editor's windows as a user would: clicks and drags raised on the
-''' controls, so the handlers the program joins to them run; dialogs answered from the window's queue.
-''' </summary>
-Friend Module EditorDriver
-    ''' <summary>
-    ''' Calls a control's own On... method, which raises the event its handlers listen to.
-    ''' </summary>
-    Friend Sub Raise(ByVal control As Control, ByVal name As String, ByVal e As EventArgs)
-        Try
-            control.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {e.GetType()}, Nothing).Invoke(control, {e})
-        Catch ex As TargetInvocationException
-            ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-        End Try
-    End Sub
-
-    Friend Sub Click(ByVal control As Control, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
-        Dim e As New MouseEventArgs(button, 1, x, y, 0)
-        For Each name As String In {"OnMouseDown", "OnClick", "OnMouseClick", "OnMouseUp"}
-            Raise(control, name, e)
-        Next
-    End Sub
-
-    ''' <summary>
-    ''' Left button down at from, moved by (dx, dy) pixels, released.
-    ''' </summary>
-    Friend Sub Drag(ByVal control As Control, ByVal from As Point, ByVal dx As Integer, ByVal dy As Integer)
-        Raise(control, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, from.X, from.Y, 0))
-        Raise(control, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, from.X + dx, from.Y + dy, 0))
-        Raise(control, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, from.X + dx, from.Y + dy, 0))
-    End Sub
-
-    Friend Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(child) {child}.Concat(Descendants(child)))
-    End Function
-
-    Friend Function PrivateField(Of T)(ByVal owner As Object, ByVal name As String) As T
-        Return CType(owner.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(owner), T)
-    End Function
-End Module
-
 ''' <summary>
 ''' The editor's layout, stair, level data, map view, help and window jobs on a made-up image, each
 ''' driven through frmMain's handlers and the dialogs they open, on a window Program.Main shows.
@@ -58,7 +14,6 @@ Public Class EditorJobTests
     Private ReadOnly savedConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
     Private ReadOnly image As String = Path.Combine(folder, "dungeon.nes")
     Private ReadOnly record As Integer = TestImage.FirstQuestRecords(0)
-    Private failure As ExceptionDispatchInfo
 
     Public Sub New()
         Directory.CreateDirectory(folder)
@@ -78,7 +33,7 @@ Public Class EditorJobTests
                         ' Room (1,2) has layout 44: Cancel in the warning leaves it unedited.
                         Click(main.CompositeMap, MouseButtons.Left, 1 * 8 + 3, 2 * 8 + 3)
                         Dim warned As Boolean = False
-                        Answer(main, Function(form) form.GetType().Name = "MessageBoxForm",
+                        Answer(main, AddressOf IsMessageBox,
                                Sub(box)
                                    warned = True
                                    box.DialogResult = DialogResult.Cancel
@@ -215,7 +170,7 @@ Public Class EditorJobTests
                                    ' The new entry's menu: vertical, then compressed (cut to one tile, 16 used).
                                    Dim added As Panel = EntryAt(map, 0, 0)
                                    For Each item As MenuItem In {map.mnuVertical, map.mnuCompressed}
-                                       PostMenuClick(map, map.cmnItemProps, item)
+                                       AnswerMenu(map, map.cmnItemProps, item, added, New Point(2, 2))
                                        Raise(added, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0))
                                    Next
                                    ' Row 2's entry (three rooms from column 1) removed.
@@ -296,7 +251,7 @@ Public Class EditorJobTests
 
                         Assert.True(main.WarningButton.Available)
                         Dim warned As String = Nothing
-                        Answer(main, Function(form) form.GetType().Name = "MessageBoxForm",
+                        Answer(main, AddressOf IsMessageBox,
                                Sub(box)
                                    warned = box.Text
                                    box.DialogResult = DialogResult.OK
@@ -328,77 +283,14 @@ Public Class EditorJobTests
     End Sub
 
     ''' <summary>
-    ''' Posts a click on a menu item for the context menu the next step opens, then closes the menu.
-    ''' </summary>
-    Private Sub PostMenuClick(ByVal owner As Form, ByVal menu As ContextMenu, ByVal item As MenuItem)
-        owner.BeginInvoke(CType(Sub()
-                                    Try
-                                        item.PerformClick()
-                                    Catch ex As Exception
-                                        If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
-                                    End Try
-                                    GetType(ContextMenu).GetMethod("Hide", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menu, Nothing)
-                                End Sub, Action))
-    End Sub
-
-    ''' <summary>
-    ''' Posts a step that waits for the next dialog find accepts to be shown, then answers it; a
-    ''' failure is kept for the test and the dialog ended.
-    ''' </summary>
-    Private Sub Answer(ByVal main As Form, ByVal find As Func(Of Form, Boolean), ByVal reply As Action(Of Form))
-        Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
-        Dim attempt As Action = Nothing
-        attempt = Sub()
-                      Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(form) form.Visible AndAlso find(form))
-                      If dialog Is Nothing Then
-                          If DateTime.Now < deadline Then main.BeginInvoke(attempt)
-                          Return
-                      End If
-                      Try
-                          reply(dialog)
-                      Catch ex As Exception
-                          If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
-                          dialog.DialogResult = DialogResult.Cancel
-                      End Try
-                  End Sub
-        main.BeginInvoke(attempt)
-    End Sub
-
-    ''' <summary>
-    ''' Runs Program.Main on a thread of its own; once its window idles, the image is opened through
-    ''' the Open button's file dialog, quest 1 level 1 chosen and job run. Then the window is closed
-    ''' without saving.
+    ''' Runs the editor with the image opened and quest 1 level 1 chosen, then job.
     ''' </summary>
     Private Sub RunOnLevel1(ByVal job As Action(Of frmMain))
-        failure = Nothing
-        Dim ui As New Thread(
-            Sub()
-                Dim onIdle As EventHandler = Nothing
-                onIdle = Sub(sender, e)
-                             RemoveHandler Application.Idle, onIdle
-                             Dim main As frmMain = Application.OpenForms.OfType(Of frmMain)().Single()
-                             Try
-                                 Answer(main, Function(form) form IsNot main AndAlso Descendants(form).OfType(Of ComboBox)().Any(),
-                                        Sub(dialog)
-                                            Descendants(dialog).OfType(Of ComboBox)().First(Function(box) box.GetType() Is GetType(ComboBox) AndAlso box.DropDownStyle = ComboBoxStyle.DropDown).Text = image
-                                            CType(dialog.AcceptButton, Button).PerformClick()
-                                        End Sub)
-                                 main.btnOpen.PerformClick()
-                                 main.btnQ1L1.PerformClick()
-                                 job(main)
-                             Catch ex As Exception
-                                 If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
-                             End Try
-                             Answer(main, Function(form) form.GetType().Name = "MessageBoxForm", Sub(box) box.DialogResult = DialogResult.No)
-                             main.Close()
-                         End Sub
-                AddHandler Application.Idle, onIdle
-                Program.Main()
-            End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.Start()
-        Assert.True(ui.Join(TimeSpan.FromMinutes(2)), "the editor's window did not close")
-        If failure IsNot Nothing Then failure.Throw()
+        RunEditor(Sub(main)
+                      OpenImage(main, image)
+                      main.btnQ1L1.PerformClick()
+                      job(main)
+                  End Sub)
     End Sub
 End Class
 End Namespace

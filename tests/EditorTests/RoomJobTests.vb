@@ -1,8 +1,6 @@
 Imports System.Diagnostics
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
-Imports System.Runtime.ExceptionServices
 Imports System.Threading
 Imports DungeonMaster
 
@@ -19,7 +17,6 @@ Public Class RoomJobTests
     Private ReadOnly savedConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
     Private ReadOnly image As String = Path.Combine(folder, "dungeon.nes")
     Private ReadOnly original() As Byte = TestImage.Build()
-    Private failure As ExceptionDispatchInfo
 
     Public Sub New()
         Directory.CreateDirectory(folder)
@@ -41,7 +38,7 @@ Public Class RoomJobTests
                       Assert.False(main.btnSave.Enabled)
                       Assert.Equal("", main.FileWatcher.Path)
 
-                      OpenImage(main)
+                      OpenImage(main, image)
                       Assert.False(main.SplashLogo.Visible)
                       Assert.True(main.btnSave.Enabled AndAlso main.btnSaveAndPlay.Enabled AndAlso main.ToolStripDropDownButton1.Enabled)
                       Assert.Equal(folder, main.FileWatcher.Path.TrimEnd("/"c))
@@ -62,7 +59,7 @@ Public Class RoomJobTests
     <Fact>
     Public Sub LevelItemsLoadTheLevelAndAutomaticLoadIsKeptAcrossStarts()
         RunEditor(Sub(main)
-                      OpenImage(main)
+                      OpenImage(main, image)
                       main.btnQ1L7.PerformClick()
                       Assert.Equal("Dungeon Master - Level 7", main.Text)
                       Assert.Equal("Level 7", main.lblLevel.Text)
@@ -91,7 +88,7 @@ Public Class RoomJobTests
     <Fact>
     Public Sub ClickOnTheMapSelectsAndShowsTheRoom()
         RunEditor(Sub(main)
-                      OpenImage(main)
+                      OpenImage(main, image)
                       Click(main.CompositeMap, MouseButtons.Left, 6 * 8 + 3, 5 * 8 + 3)
                       Assert.Equal(New Point(6, 5), main.CompositeMap.SelectedRoom)
                       Assert.Equal("Dungeon Master - Level 1", main.Text)
@@ -122,7 +119,7 @@ Public Class RoomJobTests
     Public Sub RoomTogglersChangeTheScreenBytes()
         Dim room As Integer = 5 + 4 * 16
         RunEditor(Sub(main)
-                      OpenImage(main)
+                      OpenImage(main, image)
                       Click(main.CompositeMap, MouseButtons.Left, 5 * 8 + 3, 4 * 8 + 3)
                       Click(main.picDoorRight, MouseButtons.Right, 4, 4)
                       Click(main.picDoorTop, MouseButtons.Left, 4, 4)
@@ -162,7 +159,7 @@ Public Class RoomJobTests
     Public Sub EnemyWindowItemMenuAndLayoutMenuChangeTheScreenBytes()
         Dim room As Integer = 5 + 4 * 16
         RunEditor(Sub(main)
-                      OpenImage(main)
+                      OpenImage(main, image)
                       Click(main.CompositeMap, MouseButtons.Left, 5 * 8 + 3, 4 * 8 + 3)
 
                       ' Enemy 10 of the simple sheet (column 2, row 1), eight of them.
@@ -194,7 +191,7 @@ Public Class RoomJobTests
     <Fact>
     Public Sub LevelGroupTogglersAndItemPositionDraggerChangeTheLevelBytes()
         RunEditor(Sub(main)
-                      OpenImage(main)
+                      OpenImage(main, image)
                       main.btnQ1L1.PerformClick()
                       Click(main.EnemyGroupToggler, MouseButtons.Left, 4, 4)
                       Click(main.BossGroupToggler, MouseButtons.Right, 4, 4)
@@ -202,10 +199,7 @@ Public Class RoomJobTests
                       main.btnShowItemPositions.PerformClick()
                       Assert.True(main.ItemPos1.Visible)
                       Assert.Equal(New Point(5 * 16, 3 * 16), main.ItemPos1.Location)
-                      Dim grab As New MouseEventArgs(MouseButtons.Left, 1, 8, 8, 0)
-                      Raise(main.ItemPos1, "OnMouseDown", grab)
-                      Raise(main.ItemPos1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 8 + 32, 8 + 16, 0))
-                      Raise(main.ItemPos1, "OnMouseUp", grab)
+                      Drag(main.ItemPos1, New Point(8, 8), 32, 16)
                       Assert.Equal(New Point(7 * 16, 4 * 16), main.ItemPos1.Location)
                       main.btnSave.PerformClick()
                   End Sub)
@@ -227,7 +221,7 @@ Public Class RoomJobTests
         Dim topDoor As Integer = TestImage.ScreenByte(0, room, 0)
         Try
             RunEditor(Sub(main)
-                          OpenImage(main)
+                          OpenImage(main, image)
                           Click(main.picDoorTop, MouseButtons.Right, 4, 4)
                           main.btnSave.PerformClick()
                           Assert.Equal(2 << 5, File.ReadAllBytes(image)(topDoor) And &HE0)
@@ -252,7 +246,7 @@ Public Class RoomJobTests
             Assert.Equal(3 << 5, File.ReadAllBytes(image)(topDoor) And &HE0)
 
             RunEditor(Sub(main)
-                          OpenImage(main)
+                          OpenImage(main, image)
                           Click(main.picDoorTop, MouseButtons.Right, 4, 4)
                           Answer(main, AddressOf IsMessageBox, Sub(box) PressButton(box, "Yes"))
                           main.Close()
@@ -267,7 +261,7 @@ Public Class RoomJobTests
     <Fact>
     Public Sub FileChangedOutsideOffersIgnoreAndReload()
         RunEditor(Sub(main)
-                      OpenImage(main)
+                      OpenImage(main, image)
                       Dim before As String = main.lblHex.Text
                       File.WriteAllText(Path.Combine(folder, "beside.txt"), "another file")
                       Pump(TimeSpan.FromMilliseconds(500))
@@ -299,139 +293,5 @@ Public Class RoomJobTests
     Private Function ScreenHex(ByVal map As Integer, ByVal screen As Integer) As String
         Return String.Join(" ", Enumerable.Range(0, 6).Select(Function(plane) original(TestImage.ScreenByte(map, screen, plane)).ToString("X2")))
     End Function
-
-    Private Sub OpenImage(ByVal main As frmMain)
-        Answer(main, AddressOf IsFileDialog,
-               Sub(dialog)
-                   ' The dialog's file name box is its one editable combo box.
-                   Dim name As ComboBox = Descendants(dialog).OfType(Of ComboBox)().First(Function(box) box.GetType() Is GetType(ComboBox) AndAlso box.DropDownStyle = ComboBoxStyle.DropDown)
-                   name.Text = image
-                   CType(dialog.AcceptButton, Button).PerformClick()
-               End Sub)
-        main.btnOpen.PerformClick()
-        Assert.False(main.SplashLogo.Visible)
-    End Sub
-
-    Private Shared Function IsFileDialog(ByVal form As Form) As Boolean
-        Return TypeOf form IsNot frmMain AndAlso Descendants(form).OfType(Of ComboBox)().Any()
-    End Function
-
-    Private Shared Function IsMessageBox(ByVal form As Form) As Boolean
-        Return form.GetType().Name = "MessageBoxForm"
-    End Function
-
-    Private Shared Sub PressButton(ByVal form As Form, ByVal text As String)
-        Descendants(form).OfType(Of Button)().First(Function(button) button.Text = text).PerformClick()
-    End Sub
-
-    Private Shared Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(child) {child}.Concat(Descendants(child)))
-    End Function
-
-    ''' <summary>
-    ''' A mouse click as Windows Forms delivers it: down, click, mouse click, up.
-    ''' </summary>
-    Private Shared Sub Click(ByVal control As Control, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
-        Dim e As New MouseEventArgs(button, 1, x, y, 0)
-        For Each name As String In {"OnMouseDown", "OnClick", "OnMouseClick", "OnMouseUp"}
-            Raise(control, name, e)
-        Next
-    End Sub
-
-    Private Shared Sub Raise(ByVal control As Control, ByVal name As String, ByVal e As EventArgs)
-        Dim method As MethodInfo = GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {If(name = "OnClick", GetType(EventArgs), GetType(MouseEventArgs))}, Nothing)
-        Try
-            method.Invoke(control, {e})
-        Catch ex As TargetInvocationException
-            ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' Posts a step that, once the next modal dialog is open (its loop pumps the window's queue),
-    ''' finds it and answers it. A failure is kept for the test and the dialog closed.
-    ''' </summary>
-    Private Sub Answer(ByVal main As Form, ByVal find As Func(Of Form, Boolean), ByVal reply As Action(Of Form))
-        Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
-        Dim attempt As Action = Nothing
-        attempt = Sub()
-                      If main.IsDisposed OrElse main.Disposing Then Return
-                      Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(form) form.Visible AndAlso find(form))
-                      If dialog Is Nothing Then
-                          If DateTime.Now < deadline Then main.BeginInvoke(attempt)
-                          Return
-                      End If
-                      Try
-                          reply(dialog)
-                      Catch ex As Exception
-                          If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
-                          dialog.Hide()
-                      End Try
-                  End Sub
-        main.BeginInvoke(attempt)
-    End Sub
-
-    ''' <summary>
-    ''' Posts a step for the context menu the next click opens: the pointer is put on point of owner
-    ''' and the menu item clicked, then the menu closed (Mono's ContextMenu.Hide).
-    ''' </summary>
-    Private Sub AnswerMenu(ByVal main As Form, ByVal menu As ContextMenu, ByVal item As MenuItem, ByVal owner As Control, ByVal point As Point)
-        main.BeginInvoke(CType(Sub()
-                                   Try
-                                       Cursor.Position = owner.PointToScreen(point)
-                                       item.PerformClick()
-                                   Catch ex As Exception
-                                       If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
-                                   End Try
-                                   GetType(ContextMenu).GetMethod("Hide", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menu, Nothing)
-                               End Sub, Action))
-    End Sub
-
-    Private Shared Sub WaitFor(ByVal condition As Func(Of Boolean))
-        Dim waited As Stopwatch = Stopwatch.StartNew()
-        While Not condition() AndAlso waited.Elapsed.TotalSeconds < 10
-            Pump(TimeSpan.FromMilliseconds(20))
-        End While
-        Assert.True(condition())
-    End Sub
-
-    Private Shared Sub Pump(ByVal time As TimeSpan)
-        Dim waited As Stopwatch = Stopwatch.StartNew()
-        Do
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop While waited.Elapsed < time
-    End Sub
-
-    ''' <summary>
-    ''' Runs Program.Main on a thread of its own; when the main window first idles, job gets it. The
-    ''' window is then closed, a save prompt answered No.
-    ''' </summary>
-    Private Sub RunEditor(ByVal job As Action(Of frmMain))
-        failure = Nothing
-        Dim ui As New Thread(
-            Sub()
-                Dim onIdle As EventHandler = Nothing
-                onIdle = Sub(sender, e)
-                             RemoveHandler Application.Idle, onIdle
-                             Dim main As frmMain = Application.OpenForms.OfType(Of frmMain)().Single()
-                             Try
-                                 job(main)
-                             Catch ex As Exception
-                                 If failure Is Nothing Then failure = ExceptionDispatchInfo.Capture(ex)
-                             End Try
-                             If Not main.IsDisposed Then
-                                 Answer(main, AddressOf IsMessageBox, Sub(box) PressButton(box, "No"))
-                                 main.Close()
-                             End If
-                         End Sub
-                AddHandler Application.Idle, onIdle
-                Program.Main()
-            End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.Start()
-        Assert.True(ui.Join(TimeSpan.FromMinutes(2)), "the editor's window did not close")
-        If failure IsNot Nothing Then failure.Throw()
-    End Sub
 End Class
 End Namespace

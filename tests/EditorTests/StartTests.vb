@@ -1,7 +1,4 @@
 Imports System.IO
-Imports System.Linq
-Imports System.Runtime.ExceptionServices
-Imports System.Threading
 Imports DungeonMaster
 
 ' Windows Forms under Mono wants one form-driving test at a time.
@@ -36,37 +33,9 @@ Public Class StartTests
         End Get
     End Property
 
-    ''' <summary>
-    ''' Runs Program.Main on a thread of its own. When its main window first idles, look gets the
-    ''' window, which is then closed the way a user closes it, so Main returns.
-    ''' </summary>
-    Private Shared Sub RunProgram(ByVal look As Action(Of frmMain))
-        Dim failure As ExceptionDispatchInfo = Nothing
-        Dim ui As New Thread(
-            Sub()
-                Dim onIdle As EventHandler = Nothing
-                onIdle = Sub(sender, e)
-                             RemoveHandler Application.Idle, onIdle
-                             Dim main As frmMain = Application.OpenForms.OfType(Of frmMain)().Single()
-                             Try
-                                 look(main)
-                             Catch ex As Exception
-                                 failure = ExceptionDispatchInfo.Capture(ex)
-                             End Try
-                             main.Close()
-                         End Sub
-                AddHandler Application.Idle, onIdle
-                Program.Main()
-            End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.Start()
-        Assert.True(ui.Join(TimeSpan.FromMinutes(2)), "the editor's window did not close")
-        If failure IsNot Nothing Then failure.Throw()
-    End Sub
-
     <Fact>
     Public Sub StartShowsTheMainWindowAndClosingSavesTheSettings()
-        RunProgram(Sub(main)
+        RunEditor(Sub(main)
                        Assert.True(main.Visible)
                        Assert.True(main.ToolStrip1.Visible)
                        Assert.True(main.btnOpen.Visible)
@@ -85,7 +54,7 @@ Public Class StartTests
     Public Sub SavedSettingsAreLoadedAtStart()
         File.WriteAllText(SettingsFile, "<?xml version=""1.0""?><Settings><AutomaticLevelLoad>false</AutomaticLevelLoad></Settings>")
 
-        RunProgram(Sub(main) Assert.False(main.btnAutomaticLevelLoad.Checked))
+        RunEditor(Sub(main) Assert.False(main.btnAutomaticLevelLoad.Checked))
 
         Assert.Contains("<AutomaticLevelLoad>false</AutomaticLevelLoad>", File.ReadAllText(SettingsFile))
     End Sub
@@ -94,7 +63,7 @@ Public Class StartTests
     Public Sub CorruptSettingsGiveTheWarningAndDefaults()
         File.WriteAllText(SettingsFile, "<Settings><AutomaticLevelLoad>")
 
-        RunProgram(Sub(main)
+        RunEditor(Sub(main)
                        Assert.True(main.WarningButton.Available)
                        Assert.True(main.btnAutomaticLevelLoad.Checked)
                    End Sub)

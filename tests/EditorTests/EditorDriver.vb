@@ -1,4 +1,5 @@
 Imports System.Diagnostics
+Imports System.IO
 Imports System.Linq
 Imports System.Reflection
 Imports System.Runtime.ExceptionServices
@@ -167,4 +168,28 @@ Friend Module EditorDriver
         If failure IsNot Nothing Then failure.Throw()
     End Sub
 End Module
+
+''' <summary>
+''' A folder of each test's own, which the editor takes as its application-data folder, and the
+''' path the test writes its image to; the folder is removed and the warning dismissed after it.
+''' </summary>
+Public MustInherit Class EditorFolder
+    Implements IDisposable
+
+    Protected ReadOnly folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Protected ReadOnly image As String = Path.Combine(folder, "dungeon.nes")
+    Private ReadOnly savedConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+
+    Protected Sub New()
+        Directory.CreateDirectory(folder)
+        ' Mono takes the application-data folder from XDG_CONFIG_HOME.
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", savedConfigHome)
+        Program.DismissWarning()
+        Directory.Delete(folder, True)
+    End Sub
+End Class
 End Namespace

@@ -8,23 +8,12 @@ Namespace EditorTests
 ''' driven through frmMain's handlers and the dialogs they open, on a window Program.Main shows.
 ''' </summary>
 Public Class EditorJobTests
-    Implements IDisposable
+    Inherits EditorFolder
 
-    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-    Private ReadOnly savedConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-    Private ReadOnly image As String = Path.Combine(folder, "dungeon.nes")
     Private ReadOnly record As Integer = TestImage.FirstQuestRecords(0)
 
     Public Sub New()
-        Directory.CreateDirectory(folder)
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder)
         TestImage.WriteTo(image)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", savedConfigHome)
-        Program.DismissWarning()
-        Directory.Delete(folder, True)
     End Sub
 
     <Fact>

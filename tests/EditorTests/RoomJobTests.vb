@@ -11,22 +11,12 @@ Namespace EditorTests
 ''' enemy window, the item menu) are answered by steps posted to the window's queue before they open.
 ''' </summary>
 Public Class RoomJobTests
-    Implements IDisposable
+    Inherits EditorFolder
 
-    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-    Private ReadOnly savedConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-    Private ReadOnly image As String = Path.Combine(folder, "dungeon.nes")
     Private ReadOnly original() As Byte = TestImage.Build()
 
     Public Sub New()
-        Directory.CreateDirectory(folder)
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder)
         File.WriteAllBytes(image, original)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", savedConfigHome)
-        Directory.Delete(folder, True)
     End Sub
 
     <Fact>

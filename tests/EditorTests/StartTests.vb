@@ -10,42 +10,27 @@ Namespace EditorTests
 ''' the main window and saves the settings when it closes. Each test gets its own folder.
 ''' </summary>
 Public Class StartTests
-    Implements IDisposable
-
-    Private ReadOnly configFolder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-    Private ReadOnly savedConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-
-    Public Sub New()
-        Directory.CreateDirectory(configFolder)
-        ' Mono takes the application-data folder from XDG_CONFIG_HOME.
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", configFolder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", savedConfigHome)
-        Program.DismissWarning()
-        Directory.Delete(configFolder, True)
-    End Sub
+    Inherits EditorFolder
 
     Private ReadOnly Property SettingsFile() As String
         Get
-            Return Path.Combine(configFolder, "dmsettings.xml")
+            Return Path.Combine(folder, "dmsettings.xml")
         End Get
     End Property
 
     <Fact>
     Public Sub StartShowsTheMainWindowAndClosingSavesTheSettings()
         RunEditor(Sub(main)
-                       Assert.True(main.Visible)
-                       Assert.True(main.ToolStrip1.Visible)
-                       Assert.True(main.btnOpen.Visible)
-                       Assert.True(main.CompositeMap.Visible)
-                       Assert.True(main.picRoom.Visible)
-                       Assert.True(main.SplashLogo.Visible)
-                       Assert.Equal(0, main.SplashLogo.Parent.Controls.GetChildIndex(main.SplashLogo))
-                       Assert.True(main.btnAutomaticLevelLoad.Checked)
-                       Assert.False(main.WarningButton.Available)
-                   End Sub)
+                      Assert.True(main.Visible)
+                      Assert.True(main.ToolStrip1.Visible)
+                      Assert.True(main.btnOpen.Visible)
+                      Assert.True(main.CompositeMap.Visible)
+                      Assert.True(main.picRoom.Visible)
+                      Assert.True(main.SplashLogo.Visible)
+                      Assert.Equal(0, main.SplashLogo.Parent.Controls.GetChildIndex(main.SplashLogo))
+                      Assert.True(main.btnAutomaticLevelLoad.Checked)
+                      Assert.False(main.WarningButton.Available)
+                  End Sub)
 
         Assert.Contains("<AutomaticLevelLoad>true</AutomaticLevelLoad>", File.ReadAllText(SettingsFile))
     End Sub
@@ -64,9 +49,9 @@ Public Class StartTests
         File.WriteAllText(SettingsFile, "<Settings><AutomaticLevelLoad>")
 
         RunEditor(Sub(main)
-                       Assert.True(main.WarningButton.Available)
-                       Assert.True(main.btnAutomaticLevelLoad.Checked)
-                   End Sub)
+                      Assert.True(main.WarningButton.Available)
+                      Assert.True(main.btnAutomaticLevelLoad.Checked)
+                  End Sub)
 
         Assert.Equal("An error occured when loading your settings. The file may have been corrupt.", Program.WarningText)
         Assert.Contains("<AutomaticLevelLoad>true</AutomaticLevelLoad>", File.ReadAllText(SettingsFile))

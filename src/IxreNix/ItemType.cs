@@ -8,6 +8,14 @@ namespace IxreNix
         public bool IsEquip { get; set; }
 
         /// <summary>
+        /// The numeric id, which GameContent matches to find an item type already loaded.
+        /// </summary>
+        public override string ToString()
+        {
+            return ItemTypeID.ToString();
+        }
+
+        /// <summary>
         /// Looks up the item's metadata by its enum value, which must be a valid key in
         /// dItemsMetadata.
         /// </summary>

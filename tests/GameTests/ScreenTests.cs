@@ -91,6 +91,12 @@ namespace GameTests
             Enter(GameScreenplayStatus.ClassMenu);
             RunUntil(GameScreenplayStatus.CharacterScreen);
             TapButton(460, 260);
+            // The narrator's lore of the quest's first step is read to its end.
+            RunUntil(GameScreenplayStatus.Lore);
+            while (Part<Lore>("lore").Enabled)
+            {
+                Tap(300, 100);
+            }
             RunUntil(GameScreenplayStatus.MapAction);
         }
 

@@ -712,12 +712,13 @@ namespace DungeonMaster
         }
 
         /// <summary>
-        /// Every inventory item is listed here, equipped ones included and marked with " (E)".
+        /// Every item but the keys is listed here, as DropItem counts them, equipped ones included and
+        /// marked with " (E)".
         /// </summary>
         private void ItemMenuDrop()
         {
             List<string> names = new List<string>();
-            foreach (var it in gameCore.player.inventory)
+            foreach (var it in gameCore.player.items)
             {
                 if (gameCore.player.equip.allEquip.Contains(it))
                 {

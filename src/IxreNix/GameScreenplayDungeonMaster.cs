@@ -561,7 +561,7 @@ namespace IxreNix
 					}
 					break;
 				case (int)GameMenuStatus.Character:
-					if (gameCore.player.inventory.Count > 0)
+					if (gameCore.player.items.Count > 0)
 					{
 						gameStatus = GameScreenplayStatus.DropItemMenu;
 					}

@@ -517,6 +517,13 @@ namespace GameTests
             TapMenu(0, 5);
             Assert.Equal(GameScreenplayStatus.MapAction, Status);
 
+            // Keys are not dropped, so with only a key there is nothing to drop.
+            hero.inventory.Add(ItemFactory.GenerateItemBase(1, new Pair<int, int>()));
+            Enter(GameScreenplayStatus.WorldMenu);
+            TapMenu(3, 5);
+            Assert.Equal(GameScreenplayStatus.MapAction, Status);
+            Assert.Single(hero.keys);
+
             hero.board.Map = (int)MapsNome.Room;
             Enter(GameScreenplayStatus.WorldMenu);
             Assert.Equal(new[] { "Use Item", "Equipament", "Pick Up", "Drop" }, MenuEntries().Select(m => m.itemName));

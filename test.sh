@@ -22,8 +22,9 @@ if [ -f tests/EditorTests/EditorTests.vbproj ]; then
   fi
 fi
 
-# The game: C#, net10.0, MonoGame DesktopGL and SQLite.
+# The game: C#, net10.0, MonoGame DesktopGL and SQLite; its Android host program is built too.
 if [ -f tests/GameTests/GameTests.csproj ]; then
+  dotnet build stubs/AndroidHost/AndroidHost.csproj -nologo -v q || status=1
   xvfb-run -a -s "-screen 0 1280x800x24" dotnet test tests/GameTests/GameTests.csproj -nologo \
     --logger "trx;LogFileName=game.trx" --results-directory "$out" || status=1
   if [ -f "$out/game.trx" ]; then

@@ -496,6 +496,7 @@ namespace GameTests
             Assert.Equal(new[] { "Attack" }, MenuEntries().Select(m => m.itemName));
 
             hero.magics.Clear();
+            Enter(GameScreenplayStatus.MapAction);
             Enter(GameScreenplayStatus.CombatMenu);
             Assert.Equal(new[] { "Attack" }, MenuEntries().Select(m => m.itemName));
         }

@@ -1,5 +1,4 @@
 using System;
-using System.IO;
 using System.Linq;
 using Android.Content.Res;
 using IxreNix;
@@ -12,17 +11,10 @@ namespace GameTests
 {
     /// <summary>
     /// Builds the engine as Dungeon does and feeds its screenplay the screen flags, one frame a
-    /// call. The saves go to a home folder (HOME) of this test run.
+    /// call.
     /// </summary>
     static class Engine
     {
-        static Engine()
-        {
-            string home = Path.Combine(Path.GetTempPath(), "GameTests-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(home);
-            Environment.SetEnvironmentVariable("HOME", home);
-        }
-
         public static GameCore NewGameCore()
         {
             AssetManager assets = new AssetManager();

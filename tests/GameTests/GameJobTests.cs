@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.IO;
 using System.Linq;
 using System.Reflection;
 using Android.App;
@@ -18,82 +17,14 @@ namespace GameTests
     /// Activity1 builds it and runs one update and draw at a time, so its UpdateGameCore feeds the
     /// screenplay the screens' flags; a tap sets the pointer as a click does, in design pixels.
     /// </summary>
-    public class GameJobTests
+    public class GameJobTests : GameDriver
     {
-        private readonly Dungeon dungeon;
-        private readonly GameCore gameCore;
-
-        static GameJobTests()
-        {
-            // The saves go to a home folder (HOME) of this test run.
-            string home = Path.Combine(Path.GetTempPath(), "GameTests-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(home);
-            Environment.SetEnvironmentVariable("HOME", home);
-        }
-
-        public GameJobTests()
-        {
-            dungeon = new Dungeon(new Activity().Assets);
-            dungeon.IsFixedTimeStep = false;
-            gameCore = Part<GameCore>(dungeon, "gameCore");
-            dungeon.RunOneFrame();
-            Arrow.LeftClick = false;
-        }
-
-        private static T Part<T>(object owner, string name)
-        {
-            return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
-        }
-
-        private GameScreenplayStatus Status
-        {
-            get { return gameCore.screenplay.gameStatus; }
-        }
-
-        private void Enter(GameScreenplayStatus status)
-        {
-            gameCore.screenplay.gameStatus = status;
-            gameCore.screenplay.StatusChange = true;
-            dungeon.RunOneFrame();
-        }
-
-        /// <summary>
-        /// Runs frames until the state is reached; lore met on the way is read to its end.
-        /// </summary>
-        private void RunUntil(GameScreenplayStatus status)
-        {
-            DateTime end = DateTime.Now.AddSeconds(30);
-            while (Status != status && DateTime.Now < end)
-            {
-                if (Status == GameScreenplayStatus.Lore && status != GameScreenplayStatus.Lore)
-                    Tap(300, 100);
-                dungeon.RunOneFrame();
-            }
-            Assert.Equal(status, Status);
-        }
-
-        private void Tap(float x, float y)
-        {
-            Arrow.Position = new Vector2(x, y);
-            Arrow.LeftClick = true;
-            dungeon.RunOneFrame();
-        }
-
-        /// <summary>
-        /// Taps a point of the layout that buttons and icons are drawn in (one factor for both axes).
-        /// </summary>
-        private void TapAspect(int x, int y)
-        {
-            double aspect = Math.Min(ResolutionHelper.ScreenWidthFactor, ResolutionHelper.ScreenHeightFactor);
-            Tap((float)(x * aspect / ResolutionHelper.ScreenWidthFactor), (float)(y * aspect / ResolutionHelper.ScreenHeightFactor));
-        }
-
         /// <summary>
         /// Taps an overlay icon by its place in 16-pixel tiles, as OverlayXNA lays the icons out.
         /// </summary>
         private void TapIcon(int tileX, int tileY)
         {
-            TapAspect(tileX * 16 + 32, tileY * 16 + 32);
+            TapButton(tileX * 16, tileY * 16);
         }
 
         /// <summary>
@@ -136,11 +67,7 @@ namespace GameTests
         /// </summary>
         private void HeroOnMap()
         {
-            gameCore.PickedName = "HERO";
-            gameCore.PickedColor = (int)eMSXColor.lightblue;
-            Enter(GameScreenplayStatus.ClassMenu);
-            RunUntil(GameScreenplayStatus.CharacterScreen);
-            TapAspect(460 + 32, 260 + 32);
+            NewHeroIntoPlay();
             RunUntil(GameScreenplayStatus.MapAction);
             gameCore.enemies.Clear();
             gameCore.openables.Clear();
@@ -213,12 +140,12 @@ namespace GameTests
             Enter(GameScreenplayStatus.StartMenu);
             TapMenu(2, 3);
             Assert.Equal(GameScreenplayStatus.SetName, Status);
-            TapAspect(234 + 32, 24 + 32);
-            TapAspect(484 + 32, 64 + 32);
+            TapButton(234, 24);
+            TapButton(484, 64);
             RunUntil(GameScreenplayStatus.SetColor);
             Tap(184, 168);
             RunUntil(GameScreenplayStatus.CharacterScreen);
-            TapAspect(460 + 32, 260 + 32);
+            TapButton(460, 260);
             RunUntil(GameScreenplayStatus.MapAction);
 
             Assert.Equal(1, gameCore.player.board.Map);
@@ -249,13 +176,13 @@ namespace GameTests
             Engine.NewHero("SECOND");
             Enter(GameScreenplayStatus.LoadScreen);
 
-            TapAspect(470 + 32, 20 + 32);
+            TapButton(470, 20);
             RunUntil(GameScreenplayStatus.DeleteMenu);
             TapMenu(1, 2);
             RunUntil(GameScreenplayStatus.LoadScreen);
             Assert.Equal(2, gameCore.db.CarregaListaPlayers().Count);
 
-            TapAspect(470 + 32, 20 + 32);
+            TapButton(470, 20);
             RunUntil(GameScreenplayStatus.DeleteMenu);
             int picked = gameCore.PickedPlayerID;
             TapMenu(0, 2);
@@ -422,10 +349,10 @@ namespace GameTests
             Assert.Equal(2, hero.Level);
             Assert.Equal(hero.MaxHP, hero.HP);
             hero.HP -= 5;
-            TapAspect(380 + 32, 260 + 32);
+            TapButton(380, 260);
             Assert.Equal((0, hero.MaxHP - 2), (hero.Gold, hero.HP));
 
-            TapAspect(460 + 32, 260 + 32);
+            TapButton(460, 260);
             RunUntil(GameScreenplayStatus.MapAction);
             gameCore.enemies.Clear();
             gameCore.openables.Clear();

@@ -1,7 +1,5 @@
 using System;
-using System.IO;
 using System.Reflection;
-using Android.Content.Res;
 using DungeonMaster;
 using IxreNix;
 using LandeLix;
@@ -16,84 +14,14 @@ namespace GameTests
     /// a time, and taps by setting the pointer as a click does. The games are not disposed:
     /// disposing one shuts MonoGame's sound down for the whole process.
     /// </summary>
-    public class ScreenTests
+    public class ScreenTests : GameDriver
     {
-        private readonly Dungeon dungeon;
-        private readonly GameCore gameCore;
-
-        static ScreenTests()
-        {
-            // The saves go to a Personal folder (HOME) of this test run.
-            string home = Path.Combine(Path.GetTempPath(), "GameTests-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(home);
-            Environment.SetEnvironmentVariable("HOME", home);
-        }
-
-        public ScreenTests()
-        {
-            dungeon = new Dungeon(new AssetManager());
-            dungeon.IsFixedTimeStep = false;
-            gameCore = Part<GameCore>("gameCore");
-            dungeon.RunOneFrame();
-            Arrow.LeftClick = false;
-        }
-
-        private T Part<T>(string name)
-        {
-            return (T)typeof(Dungeon).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dungeon);
-        }
-
-        private GameScreenplayStatus Status
-        {
-            get { return gameCore.screenplay.gameStatus; }
-        }
-
-        /// <summary>
-        /// Puts the screenplay in a state as a transition into it does, and runs the frame that
-        /// sets the screen up.
-        /// </summary>
-        private void Enter(GameScreenplayStatus status)
-        {
-            gameCore.screenplay.gameStatus = status;
-            gameCore.screenplay.StatusChange = true;
-            dungeon.RunOneFrame();
-        }
-
-        private void RunUntil(GameScreenplayStatus status)
-        {
-            for (int i = 0; i < 300 && Status != status; i++)
-            {
-                dungeon.RunOneFrame();
-            }
-            Assert.Equal(status, Status);
-        }
-
-        private void Tap(float x, float y)
-        {
-            Arrow.Position = new Vector2(x, y);
-            Arrow.LeftClick = true;
-            dungeon.RunOneFrame();
-        }
-
-        /// <summary>
-        /// Taps the middle of a 64-pixel button placed with virtualRectAspectRatio.
-        /// </summary>
-        private void TapButton(int x, int y)
-        {
-            double aspect = Math.Min(ResolutionHelper.ScreenWidthFactor, ResolutionHelper.ScreenHeightFactor);
-            Tap((float)((x + 32) * aspect / ResolutionHelper.ScreenWidthFactor), (float)((y + 32) * aspect / ResolutionHelper.ScreenHeightFactor));
-        }
-
         private void NewHeroOnMap()
         {
-            gameCore.PickedName = "HERO";
-            gameCore.PickedColor = (int)eMSXColor.lightblue;
-            Enter(GameScreenplayStatus.ClassMenu);
-            RunUntil(GameScreenplayStatus.CharacterScreen);
-            TapButton(460, 260);
+            NewHeroIntoPlay();
             // The narrator's lore of the quest's first step is read to its end.
             RunUntil(GameScreenplayStatus.Lore);
-            while (Part<Lore>("lore").Enabled)
+            while (Part<Lore>(dungeon, "lore").Enabled)
             {
                 Tap(300, 100);
             }
@@ -106,7 +34,7 @@ namespace GameTests
             Enter(GameScreenplayStatus.StartMenu);
 
             Tap(200, 240);
-            Assert.Equal(2, Part<Menu2>("menu").MenuStatus);
+            Assert.Equal(2, Part<Menu2>(dungeon, "menu").MenuStatus);
 
             dungeon.RunOneFrame();
             Assert.Equal(GameScreenplayStatus.SetName, Status);
@@ -137,7 +65,7 @@ namespace GameTests
         public void MapTapBecomesTheTileUnderIt()
         {
             NewHeroOnMap();
-            TileEngineXNA tileEngine = Part<TileEngineXNA>("tileEngine");
+            TileEngineXNA tileEngine = Part<TileEngineXNA>(dungeon, "tileEngine");
             BoardElementMobile hero = gameCore.player.board;
 
             // A map twice the screen each way, the hero deep inside it: the view scrolls to keep
@@ -160,7 +88,7 @@ namespace GameTests
             Assert.Equal(new Vector2(GameGraphic.ScreenWidth / 2, GameGraphic.ScreenHeight / 2), drawn + new Vector2(source.Width / 2, source.Height / 2));
 
             Tap(drawn.X + 8, drawn.Y + 8);
-            Assert.True(Part<PlayerXNA>("human").Pressed);
+            Assert.True(Part<PlayerXNA>(dungeon, "human").Pressed);
             Pair<int, int> tile = tileEngine.ScreenMapPosition();
             Assert.Equal((hero.worldMapPosition.X, hero.worldMapPosition.Y), (tile.X, tile.Y));
 
@@ -187,7 +115,7 @@ namespace GameTests
             gameCore.screenplay.gameStatus = GameScreenplayStatus.TalkNPC;
             typeof(Dungeon).GetMethod("GameInterface", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(dungeon, null);
             dungeon.RunOneFrame();
-            Lore lore = Part<Lore>("lore");
+            Lore lore = Part<Lore>(dungeon, "lore");
             Assert.Equal(GameScreenplayStatus.Lore, Status);
 
             Tap(300, 100);
@@ -259,7 +187,7 @@ namespace GameTests
         [Fact]
         public void MenuTakesTapsOnActiveEntriesOnly()
         {
-            Menu2 menu = Part<Menu2>("menu");
+            Menu2 menu = Part<Menu2>(dungeon, "menu");
             new BackupManager(gameCore).ClearBackup();
             Enter(GameScreenplayStatus.StartMenu);
 
@@ -282,7 +210,7 @@ namespace GameTests
         [Fact]
         public void NameScreenKeepsSixLettersAndWrapsTheCursor()
         {
-            NameScreen nameScreen = Part<NameScreen>("nameScreen");
+            NameScreen nameScreen = Part<NameScreen>(dungeon, "nameScreen");
             Enter(GameScreenplayStatus.SetName);
 
             // OK does nothing while the name is empty.

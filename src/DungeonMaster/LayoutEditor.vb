@@ -122,9 +122,9 @@ Public Class LayoutEditor
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         __firstCombo += 32
-        ' Pages step by 32 and stop at 0 and 224, so the last page ends at combo 255 and eight
-        ' pages cover 256 combos.
-        If __firstCombo > 7 * 32 Then __firstCombo = 7 * 32
+        ' Pages step by 32 and stop at 0 and 48: the image's five combo tables of 16 hold combos
+        ' 0 to 79, so the last page ends at combo 79.
+        If __firstCombo > 5 * 16 - 32 Then __firstCombo = 5 * 16 - 32
         Me.DrawCombos()
     End Sub
 

@@ -365,6 +365,7 @@ Partial Public Class frmMain
             End If
 
             If (keyData = (Keys.Control Or Keys.S)) Then
+                supressChangedDialog = True
                 CurrentRom.Save()
                 keyData = Keys.None
             End If

@@ -671,8 +671,8 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub btnViewMap_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnViewMap.Click
-        ' The image covers the 8x8 window of the level starting at column -MapOffset. Only
-        ' point-of-interest rooms are drawn, shifted by MapOffset.
+        ' The image covers the 8x8 window of the level starting at column -MapOffset. Only the
+        ' rooms of the current level are drawn, shifted by MapOffset.
         Dim mm As New MapMaker(New Rectangle(-CurrentLevel.MapOffset, 0, 8, 8))
         mm.Images = currentLevelGraphics
         mm.Rom = CurrentRom

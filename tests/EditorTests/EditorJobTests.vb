@@ -49,6 +49,27 @@ Public Class EditorJobTests
     End Sub
 
     <Fact>
+    Public Sub LayoutEditorPlusPagesToTheLastCombosAndNoFurther()
+        RunOnLevel1(Sub(main)
+                        Click(main.CompositeMap, MouseButtons.Left, 6 * 8 + 3, 5 * 8 + 3)
+                        Answer(main, Function(form) TypeOf form Is LayoutEditor,
+                               Sub(form)
+                                   Dim editor As LayoutEditor = CType(form, LayoutEditor)
+                                   For page As Integer = 1 To 3
+                                       editor.Button1.PerformClick()
+                                   Next
+                                   ' The last column of the last page is combo 79, the image's last.
+                                   Click(editor.comboPalette, MouseButtons.Left, 31 * 16 + 4, 20)
+                                   Click(editor.LayoutDisplay, MouseButtons.Left, 3 * 16 + 4, 20)
+                                   editor.Close()
+                               End Sub)
+                        main.btnEditLayout.PerformClick()
+                        main.btnSave.PerformClick()
+                    End Sub)
+        Assert.Equal(79, CInt(Saved()(TestImage.LayoutStart + 12 + 3)))
+    End Sub
+
+    <Fact>
     Public Sub StairMenusAddEditAndRemoveAStairway()
         RunOnLevel1(Sub(main)
                         ' Add at (10,6): the first free slot (2) takes the room; its exit is dragged

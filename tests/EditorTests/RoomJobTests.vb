@@ -249,6 +249,20 @@ Public Class RoomJobTests
     End Sub
 
     <Fact>
+    Public Sub CtrlSSavesAsTheSaveButtonDoesWithoutTheChangedOutsidePanel()
+        Dim topDoor As Integer = TestImage.ScreenByte(0, 0, 0)
+        RunEditor(Sub(main)
+                      OpenImage(main, image)
+                      Click(main.picDoorTop, MouseButtons.Right, 4, 4)
+                      main.GetType().GetMethod("ProcessCmdKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(main, New Object() {New Message(), Keys.Control Or Keys.S})
+                      Assert.Equal(2 << 5, File.ReadAllBytes(image)(topDoor) And &HE0)
+                      Pump(TimeSpan.FromMilliseconds(1000))
+                      Assert.False(main.FileChangedPanel.Visible)
+                      Assert.True(main.ToolStrip1.Enabled)
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub FileChangedOutsideOffersIgnoreAndReload()
         RunEditor(Sub(main)
                       OpenImage(main, image)

@@ -1,18 +1,20 @@
 using Microsoft.Xna.Framework;
 using Microsoft.Xna.Framework.Graphics;
-using Microsoft.Xna.Framework.Input;
+using Microsoft.Xna.Framework.Input.Touch;
 using IxreNix;
 
 namespace LandeLix
 {
     /// <summary>
-    /// The pointer. A left mouse click stands for a tap: it sets LeftClick and Position, and the
-    /// component that acts on the tap clears LeftClick.
+    /// The pointer. A tap on the touch panel (on the desktop host a mouse click, a touch point
+    /// while EnableMouseTouchPoint is on) sets LeftClick and Position, and the component that acts
+    /// on the tap clears LeftClick. The pointer updates before every screen, so a tap counts only
+    /// in the frame it is made.
     /// </summary>
     public class Arrow : DrawableGameComponent
     {
         /// <summary>
-        /// True from a tap until a component consumes it.
+        /// True in the frame of a tap until a component consumes it.
         /// </summary>
         public static bool LeftClick;
 
@@ -31,16 +33,16 @@ namespace LandeLix
 
         private SpriteBatch spriteBatch;
         private Texture2D spriteArrow;
-        private ButtonState previousButton = ButtonState.Released;
-        private Vector2 pointer;
 
         public Arrow(Game game)
             : base(game)
         {
+            UpdateOrder = -1;
         }
 
         public override void Initialize()
         {
+            TouchPanel.EnableMouseTouchPoint = true;
             spriteArrow = TextureHelper.GeraTextura("Content/Interface/arrow.png");
             base.Initialize();
         }
@@ -53,16 +55,16 @@ namespace LandeLix
 
         public override void Update(GameTime gameTime)
         {
-            MouseState mouse = Mouse.GetState();
-            pointer = new Vector2((float)(mouse.X / ResolutionHelper.ScreenWidthFactor), (float)(mouse.Y / ResolutionHelper.ScreenHeightFactor));
-
-            // Only the press counts, so holding the button down is one tap.
-            if (mouse.LeftButton == ButtonState.Pressed && previousButton == ButtonState.Released)
+            // Only the touch's first frame counts, so holding a finger down is one tap.
+            LeftClick = false;
+            foreach (TouchLocation touch in TouchPanel.GetState())
             {
-                Position = pointer;
-                LeftClick = true;
+                if (touch.State == TouchLocationState.Pressed)
+                {
+                    Position = new Vector2((float)(touch.Position.X / ResolutionHelper.ScreenWidthFactor), (float)(touch.Position.Y / ResolutionHelper.ScreenHeightFactor));
+                    LeftClick = true;
+                }
             }
-            previousButton = mouse.LeftButton;
 
             base.Update(gameTime);
         }
@@ -70,7 +72,7 @@ namespace LandeLix
         public override void Draw(GameTime gameTime)
         {
             spriteBatch.Begin();
-            spriteBatch.Draw(spriteArrow, ResolutionHelper.virtualRect(pointer, spriteArrow.Width, spriteArrow.Height), Color.White);
+            spriteBatch.Draw(spriteArrow, ResolutionHelper.virtualRect(Position, spriteArrow.Width, spriteArrow.Height), Color.White);
             spriteBatch.End();
 
             base.Draw(gameTime);

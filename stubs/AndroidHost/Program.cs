@@ -1,11 +1,15 @@
 // Stand-in for Android starting the game: it does Android's part only. It creates Activity1 and,
 // through Instrumentation as Android does, calls OnCreate (which builds Dungeon and runs it) and
-// OnResume, then OnPause and OnDestroy when the game window closes.
+// OnResume, then OnPause and OnDestroy when the game window closes. The mouse stands for the
+// phone's touch screen.
 using System;
+using System.Reflection;
 using Android.App;
 using DungeonMaster;
 using Microsoft.Xna.Framework;
 using Microsoft.Xna.Framework.Graphics;
+using Microsoft.Xna.Framework.Input;
+using Microsoft.Xna.Framework.Input.Touch;
 
 var activity = new Activity1();
 var android = new Instrumentation();
@@ -21,6 +25,7 @@ activity.GameViewSet += game =>
 
     // Run keeps OnCreate going here, so the activity is resumed on the game's first frame.
     game.Components.Add(new FirstFrame(game, () => android.CallActivityOnResume(activity)));
+    game.Components.Add(new TouchScreen(game));
     game.Exiting += (sender, e) =>
     {
         android.CallActivityOnPause(activity);
@@ -42,5 +47,36 @@ class FirstFrame : GameComponent
     {
         Enabled = false;
         action();
+    }
+}
+
+/// <summary>
+/// The touch screen: Android hands each touch to MonoGame, whose TouchPanel gives it to the game.
+/// Here the left mouse button pressed, held and released in the game's window is that touch, as a
+/// mouse touch point, which TouchPanel takes while EnableMouseTouchPoint is on. MonoGame's desktop
+/// build turns no mouse into touches and has no public way in, so its own AddEvent is called. It
+/// runs before the game's components, so they see the touch in the same frame.
+/// </summary>
+class TouchScreen : GameComponent
+{
+    private static readonly MethodInfo addEvent = typeof(TouchPanel).GetMethod("AddEvent", BindingFlags.NonPublic | BindingFlags.Static,
+        null, new[] { typeof(int), typeof(TouchLocationState), typeof(Vector2), typeof(bool) }, null);
+    private bool down;
+
+    public TouchScreen(Game game) : base(game)
+    {
+        UpdateOrder = int.MinValue;
+    }
+
+    public override void Update(GameTime gameTime)
+    {
+        MouseState mouse = Mouse.GetState();
+        bool pressed = mouse.LeftButton == ButtonState.Pressed;
+        if (pressed || down)
+        {
+            TouchLocationState state = !down ? TouchLocationState.Pressed : pressed ? TouchLocationState.Moved : TouchLocationState.Released;
+            addEvent.Invoke(null, new object[] { 0, state, new Vector2(mouse.X, mouse.Y), true });
+        }
+        down = pressed;
     }
 }

@@ -7,6 +7,7 @@ using DungeonMaster;
 using IxreNix;
 using LandeLix;
 using Microsoft.Xna.Framework;
+using Microsoft.Xna.Framework.Input.Touch;
 using Xunit;
 
 namespace GameTests
@@ -27,8 +28,8 @@ namespace GameTests
 
     /// <summary>
     /// Drives the whole game for the tests that derive from it: Dungeon is built on the activity's
-    /// assets as Activity1 builds it and runs one update and draw at a time; a tap sets the pointer
-    /// as a click does, in design pixels.
+    /// assets as Activity1 builds it and runs one update and draw at a time; a tap is a touch on the
+    /// touch panel, given in design pixels, pressed for one frame and then lifted.
     /// </summary>
     public abstract class GameDriver
     {
@@ -80,11 +81,15 @@ namespace GameTests
             Assert.Equal(status, Status);
         }
 
+        private static readonly MethodInfo touch = typeof(TouchPanel).GetMethod("AddEvent", BindingFlags.NonPublic | BindingFlags.Static,
+            null, new[] { typeof(int), typeof(TouchLocationState), typeof(Vector2) }, null);
+
         protected void Tap(float x, float y)
         {
-            Arrow.Position = new Vector2(x, y);
-            Arrow.LeftClick = true;
+            Vector2 screen = new Vector2((float)(x * ResolutionHelper.ScreenWidthFactor), (float)(y * ResolutionHelper.ScreenHeightFactor));
+            touch.Invoke(null, new object[] { 1, TouchLocationState.Pressed, screen });
             dungeon.RunOneFrame();
+            touch.Invoke(null, new object[] { 1, TouchLocationState.Released, screen });
         }
 
         /// <summary>

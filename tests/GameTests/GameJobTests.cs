@@ -126,10 +126,19 @@ namespace GameTests
         {
             ClearSaves();
 
+            // A tap counts only on the screen it is made on: not on the title after the splash,
+            // nor on the start menu after the inn's transition.
+            Tap(300, 200);
             RunUntil(GameScreenplayStatus.Start);
             Assert.True(Part<Splash>(dungeon, "splash").Done);
+            dungeon.RunOneFrame();
+            Assert.Equal(GameScreenplayStatus.Start, Status);
             Tap(300, 200);
+            RunUntil(GameScreenplayStatus.InnTransition);
+            Tap(280, 86 + 2 * 64 + 32);
             RunUntil(GameScreenplayStatus.StartMenu);
+            dungeon.RunOneFrame();
+            Assert.Equal(GameScreenplayStatus.StartMenu, Status);
 
             Assert.Equal(new[] { false, false, true }, MenuEntries().Select(m => m.Active));
         }

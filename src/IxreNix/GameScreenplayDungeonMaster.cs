@@ -635,6 +635,11 @@ namespace IxreNix
 				case GameScreenplayStatus.Class:
 					gameCore.StartGame(menuStatus);
 					break;
+				case GameScreenplayStatus.CharacterScreen:
+					// The finish has reached the character screen: the game plays its song and
+					// then clears both flags.
+					gameCore.Finish2 = gameCore.Finish;
+					break;
 				case GameScreenplayStatus.LoadGame:
 					gameCore.LoadGame(gameCore.PickedPlayerID);
 					break;

@@ -69,6 +69,16 @@ namespace GameTests
         /// <summary>
         /// Runs frames until the state is reached; lore met on the way is read to its end.
         /// </summary>
+        /// <summary>
+        /// Runs frames while the condition holds, 30 seconds at the most.
+        /// </summary>
+        protected void RunWhile(Func<bool> condition)
+        {
+            DateTime end = DateTime.Now.AddSeconds(30);
+            while (condition() && DateTime.Now < end)
+                dungeon.RunOneFrame();
+        }
+
         protected void RunUntil(GameScreenplayStatus status)
         {
             DateTime end = DateTime.Now.AddSeconds(30);

@@ -345,16 +345,21 @@ namespace GameTests
         }
 
         [Fact]
-        public void TheInnLevelsUpAndHealsAndTheShopSellsForGold()
+        public void TheInnLevelsUpAndHealsFinishesTheGameAndTheShopSellsForGold()
         {
             HeroOnMap();
             Player hero = gameCore.player;
             hero.XP = hero.NextLevelXP + 1;
             hero.HP = 1;
             hero.Gold = 3;
+            hero.inventory.Add(ItemFactory.GenerateItemBase(13, new Pair<int, int>()));
             TapDoor();
             RunUntil(GameScreenplayStatus.InnTransition);
             RunUntil(GameScreenplayStatus.CharacterScreen);
+            // Item 13 finishes the game: the finish song plays, then the screen takes taps again.
+            Assert.True(hero.DungeonMaster && gameCore.Finish);
+            RunWhile(() => gameCore.Finish);
+            Assert.False(gameCore.Finish);
             Assert.Equal(2, hero.Level);
             Assert.Equal(hero.MaxHP, hero.HP);
             hero.HP -= 5;

@@ -10,7 +10,7 @@ namespace IxreNix
         public const int LINES = 8;//numero de linhas de texto
 
         public List<String> paragraphs;//paragrafos de texto a dividir em linhas
-        private List<String> lines;//cada linha tem no maximo cols * LINES caracteres
+        private List<String> lines;//cada linha tem no maximo cols caracteres
         public List<List<String>> outputPages;//cada pagina serve para desenhar 8 linhas
 
         public LorePage()
@@ -60,7 +60,7 @@ namespace IxreNix
         }
 
         /// <summary>
-        /// Each chunk holds up to cols * LINES characters, cut at the last space so no word is
+        /// Each chunk is one line of up to cols characters, cut at the last space so no word is
         /// split. The space stays at the end of the chunk.
         /// </summary>
         private void SetLines(int cols)
@@ -69,19 +69,19 @@ namespace IxreNix
             foreach (String s in paragraphs)
             {
                 String sub = s;
-                while (sub.Length > cols * LorePage.LINES)
+                while (sub.Length > cols)
                 {
-                    String sub1 = sub.Substring(0, cols * LorePage.LINES);
+                    String sub1 = sub.Substring(0, cols);
                     int i = 0;
                     // A chunk with no space at all runs down to an empty string and then throws.
                     while (!sub1.EndsWith(" "))
                     {
                         i++;
-                        sub1 = sub1.Substring(0, cols * LorePage.LINES - i);
+                        sub1 = sub1.Substring(0, cols - i);
                     }
-                    lines.Add(sub1.Substring(0, cols * LorePage.LINES - i));
+                    lines.Add(sub1.Substring(0, cols - i));
 
-                    sub = sub.Substring(cols * LorePage.LINES - i);
+                    sub = sub.Substring(cols - i);
 
                 }
                 lines.Add(sub);

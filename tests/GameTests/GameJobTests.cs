@@ -339,7 +339,11 @@ namespace GameTests
             TapTile(npc.board.worldMapPosition.X, npc.board.worldMapPosition.Y);
             RunUntil(GameScreenplayStatus.Lore);
 
-            Assert.True(Part<Lore>(dungeon, "lore").Visible);
+            Lore lore = Part<Lore>(dungeon, "lore");
+            Assert.True(lore.Visible);
+            // Each row of the lore fits in the panel's columns.
+            Assert.All(gameCore.screenplay.currentLore.pages.SelectMany(p => p.outputPages).SelectMany(rows => rows),
+                row => Assert.InRange(row.Trim().Length, 1, Part<int>(lore, "cols")));
             Assert.Equal(2, quest.Status);
             RunUntil(GameScreenplayStatus.MapAction);
         }

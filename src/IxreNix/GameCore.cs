@@ -994,40 +994,48 @@ namespace IxreNix
 			if (drops.Count > 0) {
 				int index = boardManager.Inside (player.board);
 				if (index != -1) {
-					Item item = drops [index];
+					Collect (index);
+				}	
+			}
+
+		}
+
+		/// <summary>
+		/// The drop at index goes to the hero, wherever it lies: the pick-up of the world menu and
+		/// the one of stepping on a drop.
+		/// </summary>
+		public void Collect (int index)
+		{
+			Item item = drops [index];
 
 
-					// Type 0 is gold: it goes straight to Gold and raises a score event instead of
-					// entering the inventory.
-					if (item.itemType.ItemTypeID == 0) {						
-						player.Gold += item.Value;
+			// Type 0 is gold: it goes straight to Gold and raises a score event instead of
+			// entering the inventory.
+			if (item.itemType.ItemTypeID == 0) {						
+				player.Gold += item.Value;
+
+				drops.Remove (item);
+
+				playCollect = true;
+
+				RaiseEventScoreLabel (eScoreType.Gold, item.Value);
+			} else {
+				// A key that is already owned is never picked up twice. Keys (type 5) also
+				// ignore the 9-item limit.
+				if ((!player.keys.Exists (l => l.ID == item.ID)) || (item.itemType.ItemTypeID != 5)) {
+
+					if ((player.items.Count < 9) || (item.itemType.ItemTypeID == 5)) {
+						player.inventory.Add (item);
 
 						drops.Remove (item);
 
 						playCollect = true;
 
-						RaiseEventScoreLabel (eScoreType.Gold, item.Value);
-					} else {
-						// A key that is already owned is never picked up twice. Keys (type 5) also
-						// ignore the 9-item limit.
-						if ((!player.keys.Exists (l => l.ID == item.ID)) || (item.itemType.ItemTypeID != 5)) {
-
-							if ((player.items.Count < 9) || (item.itemType.ItemTypeID == 5)) {
-								player.inventory.Add (item);
-
-								drops.Remove (item);
-
-								playCollect = true;
-
-								player.inventory.Sort ();
-								player.CheckEquip ();
-							}
-						}
+						player.inventory.Sort ();
+						player.CheckEquip ();
 					}
-
-				}	
+				}
 			}
-
 		}
 
 		public void DropItem (int index)

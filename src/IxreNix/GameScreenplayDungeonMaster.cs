@@ -682,6 +682,9 @@ namespace IxreNix
 				case GameScreenplayStatus.DropItem: //activates when comes from DropItem menu
 					gameCore.DropItem(menuStatus);
 					break;
+				case GameScreenplayStatus.PickUp: //activates when comes from PickUp menu
+					gameCore.Collect(menuStatus);
+					break;
 				case GameScreenplayStatus.Save:
 					gameCore.SavePlayer();
 					break;

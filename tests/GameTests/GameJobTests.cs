@@ -447,7 +447,7 @@ namespace GameTests
         }
 
         [Fact]
-        public void WorldMenuSavesLeavesSaveOutOfRoomsAndShopsAndGoesBackToTheMapFromAnEmptyList()
+        public void WorldMenuSavesPicksUpTheChosenDropLeavesSaveOutOfRoomsAndShopsAndGoesBackToTheMapFromAnEmptyList()
         {
             HeroOnMap();
             OntoTheFloor();
@@ -469,6 +469,17 @@ namespace GameTests
             TapMenu(3, 5);
             Assert.Equal(GameScreenplayStatus.MapAction, Status);
             Assert.Single(hero.keys);
+
+            // Pick Up takes the chosen drop, wherever it lies.
+            Item gold = ItemFactory.GenerateGold(false, 14, 1, new Pair<int, int>(2, 2));
+            Item potion = ItemFactory.GeneratePotion((int)eItem.GreenLifePotion, new Pair<int, int>(2, 6));
+            gameCore.drops.AddRange(new[] { gold, potion });
+            Enter(GameScreenplayStatus.WorldMenu);
+            TapMenu(2, 5);
+            TapMenu(1, 2);
+            RunUntil(GameScreenplayStatus.MapAction);
+            Assert.Contains(potion, hero.inventory);
+            Assert.Equal(new[] { gold }, gameCore.drops);
 
             hero.board.Map = (int)MapsNome.Room;
             Enter(GameScreenplayStatus.WorldMenu);

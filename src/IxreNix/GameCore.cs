@@ -446,11 +446,13 @@ namespace IxreNix
 			enemies.AddRange (previousRoomEnemies);
 
 			itemSpot = null;
+			playExit = true;
 		}
 
 		public void SetLocationRoom ()
 		{
 			drops.Clear ();
+			playEnter = true;
 
 			//set room info
 			player.board.PreviousMap = player.board.Map;
@@ -510,6 +512,7 @@ namespace IxreNix
 		public void SetLocationShop ()
 		{
 			drops.Clear ();
+			playEnter = true;
 
 			//set room info
 			player.board.PreviousMap = player.board.Map;

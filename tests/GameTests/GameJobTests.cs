@@ -578,6 +578,33 @@ namespace GameTests
         }
 
         [Fact]
+        public void RoomAndShopDoorsSoundTheWayInAndOut()
+        {
+            GameCore gameCore = Engine.NewHeroOnMap("DOORMAN");
+            BoardMap board = gameCore.boardManager.map;
+            Action throughTheDoor = () =>
+            {
+                gameCore.overlayManager.UpdateOverlayDoor();
+                gameCore.overlayManager.overlays.Find(o => o.type == OverlayType.door).Active = false;
+                Engine.Frame(gameCore);
+            };
+            foreach (MapsNome inside in new[] { MapsNome.Room, MapsNome.Shop })
+            {
+                int door = Enumerable.Range(0, board.mapWidth * board.mapHeight)
+                    .First(i => board.TransitionTo(new Pair<int, int>(i % board.mapWidth, i / board.mapWidth)) == (int)inside);
+                gameCore.player.board.SetWorldAndMapPosition(new Pair<int, int>(door % board.mapWidth, door / board.mapWidth));
+                throughTheDoor();
+                Assert.Equal(((int)inside, true, false), (gameCore.player.board.Map, gameCore.playEnter, gameCore.playExit));
+                gameCore.playEnter = false;
+                Engine.Frame(gameCore);
+                throughTheDoor();
+                Assert.Equal((1, false, true), (gameCore.player.board.Map, gameCore.playEnter, gameCore.playExit));
+                gameCore.playExit = false;
+                Engine.Frame(gameCore);
+            }
+        }
+
+        [Fact]
         public void PickingUpTakesGoldAsScoreAKeyOnceAndNoTenthItem()
         {
             GameCore gameCore = Engine.NewHeroOnMap("PICKER");

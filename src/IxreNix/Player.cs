@@ -137,10 +137,11 @@ namespace IxreNix
             Attack = BaseAttack;
             Defense = BaseDefense;
             this.DungeonMaster = dm;
-            // Clears the inventory but not magics, so calling this again on the same player adds
-            // that level's spells a second time.
+            // Clears the inventory and the spells, then the hero knows the spells of every level
+            // up to this one, once each, also when the same player is set up again.
             inventory.Clear();
-            this.magics.AddRange(GameContent.magics.FindAll(m => m.ClassID == ClassID && m.LevelID == Level));
+            this.magics.Clear();
+            this.magics.AddRange(GameContent.magics.FindAll(m => m.ClassID == ClassID && m.LevelID <= Level));
         }
         #region Continue Existing Game
         /// <summary>

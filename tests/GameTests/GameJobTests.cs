@@ -166,7 +166,10 @@ namespace GameTests
         public void LoadScreenListsTheSavedCharacterAndTheChosenOnePlays()
         {
             ClearSaves();
-            int id = Engine.NewHero("LOADED").player.ID;
+            GameCore saved = Engine.NewHero("LOADED");
+            saved.player.Level = 2;
+            saved.SavePlayer();
+            int id = saved.player.ID;
 
             Enter(GameScreenplayStatus.StartMenu);
             TapMenu(1, 3);
@@ -175,6 +178,8 @@ namespace GameTests
             RunUntil(GameScreenplayStatus.CharacterScreen);
 
             Assert.Equal((id, "LOADED"), (gameCore.player.ID, gameCore.player.Name));
+            // A level-2 hero knows the spells of levels 1 and 2.
+            Assert.Equal(new[] { "Cure" }, gameCore.player.magics.Select(m => m.Name));
         }
 
         [Fact]
@@ -562,6 +567,7 @@ namespace GameTests
             Assert.Equal(GameScreenplayStatus.InnArrival, gameCore.screenplay.gameStatus);
             Assert.Equal((1, 12, 1), (hero.HP, hero.Gold, hero.Level));
             Assert.True(gameCore.playDeath);
+            Assert.Equal(new[] { "Cure" }, hero.magics.Select(m => m.Name));
 
             gameCore.screenplay.gameStatus = GameScreenplayStatus.Attack;
             hero.Alive = false;

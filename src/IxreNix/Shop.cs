@@ -14,9 +14,10 @@ namespace IxreNix
         public const int PricePerPoint = 10;
         private static readonly eItemType[] goodsTypes = { eItemType.Potion, eItemType.Weapon, eItemType.Armor, eItemType.Shield };
         /// <summary>
-        /// The floor in front of the counter, where bought goods are laid down.
+        /// The floor in front of the counter (row 8), where bought goods are laid down, out of the
+        /// two tiles round the exit (15,18) within which a tap goes to the exit.
         /// </summary>
-        private static readonly Pair<int, int> counter = new Pair<int, int>(15, 16);
+        private static readonly Pair<int, int> counter = new Pair<int, int>(15, 9);
         private List<Item> goods;
 
         public List<Item> inventory

@@ -390,6 +390,10 @@ namespace GameTests
             dungeon.RunOneFrame();
             Item bought = Assert.Single(gameCore.drops);
             Assert.Equal((1000 - gameCore.shop.inventory[0].Value, gameCore.shop.GetItemID(0)), (hero.Gold, bought.ID));
+            // The bought item lies where a tap on it walks the hero there, and he picks it up.
+            TapTile(bought.board.worldMapPosition.X, bought.board.worldMapPosition.Y);
+            Walk();
+            Assert.Contains(bought, hero.inventory);
         }
 
         [Fact]

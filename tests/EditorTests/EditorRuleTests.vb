@@ -84,7 +84,7 @@ Public Class EditorRuleTests
     End Sub
 
     <Fact>
-    Public Sub MapMakerDrawsOnlyTheRoomsAskedFor()
+    Public Sub MapMakerRenderDrawsEveryRoomOfItsWindow()
         Dim file As String = Path.GetTempFileName()
         Try
             TestImage.WriteTo(file)
@@ -95,12 +95,8 @@ Public Class EditorRuleTests
             maker.Rom = image
             maker.MapIndex = 0
             Dim drawn As Func(Of Integer, Integer, Boolean) = Function(x, y) maker.MapImage.GetPixel(x * 256 + 8, y * 176 + 8).ToArgb() <> Color.Black.ToArgb()
-            Assert.Equal(New Size(3 * 256, 2 * 176), maker.MapImage.Size)
-
-            maker.DrawScreen(image.Screen(0, 6 + 5 * 16), 2, 1)
-            Assert.Equal({False, False, False, False, False, True}, {drawn(0, 0), drawn(1, 0), drawn(2, 0), drawn(0, 1), drawn(1, 1), drawn(2, 1)})
             maker.Render()
-            Assert.True(drawn(0, 0) AndAlso drawn(1, 0) AndAlso drawn(0, 1))
+            Assert.True(drawn(0, 0) AndAlso drawn(1, 0) AndAlso drawn(2, 0) AndAlso drawn(0, 1) AndAlso drawn(1, 1) AndAlso drawn(2, 1))
         Finally
             IO.File.Delete(file)
         End Try

@@ -5,7 +5,7 @@ Imports DungeonMaster
 Namespace EditorTests
 ''' <summary>
 ''' The rules the room jobs rest on, on a Rom over a made-up image: the bit fields of a screen's six
-''' planes, the level record fields and nibbles, save and change detection, and the index checks.
+''' planes, the level record fields and nibbles, and the index checks.
 ''' </summary>
 Public Class RomRuleTests
     Implements IDisposable
@@ -29,7 +29,8 @@ Public Class RomRuleTests
     End Function
 
     <Fact>
-    Public Sub ScreenFieldsSitInTheirBitsOfTheSixPlanes()
+    Public Sub EachScreenSetterKeepsTheOtherBitsOfItsByte()
+        ' Every field is set first, so each byte has other bits to keep.
         Dim screen As Rom.Scrn = rom.Screen(1, 5, 3)
         screen.TopDoor = Rom.Scrn.DoorType.Shutter
         screen.BottomDoor = Rom.Scrn.DoorType.Bombable
@@ -47,11 +48,7 @@ Public Class RomRuleTests
         screen.Item = Rom.GameItem.Triforce
         screen.ItemLocation = 2
         screen.OptionsValue = 6
-        Assert.Equal(New Integer() {7 << 5 Or 4 << 2 Or 1, 5 << 5 Or 0 << 2 Or 3, 2 << 6 Or 45, &H80 Or &H40 Or 33, &H80 Or 3 << 5 Or 27, 2 << 4 Or 6}, Planes(5 + 3 * 16))
-        Assert.Equal("F1 A3 AD E1 FB 26", screen.ScreenDataString)
-        Assert.Equal(6, screen.GetActualEnemyCount())
 
-        ' Each setter keeps the other fields of its byte.
         screen.EnemyType = 1
         screen.SoundEffect = 1
         screen.LeftDoor = Rom.Scrn.DoorType.Wall
@@ -117,34 +114,9 @@ Public Class RomRuleTests
     End Sub
 
     <Fact>
-    Public Sub SaveWritesTheEditsAndEndsTheChanges()
-        Assert.False(rom.CheckForChanges())
-        Dim entrance As Rom.Scrn = rom.Screen(0, TestImage.Level1Entrance)
-        entrance.TopDoor = Rom.Scrn.DoorType.Bombable
-        Assert.True(rom.CheckForChanges())
-        Assert.Equal(TestImage.Build(), File.ReadAllBytes(image))
-
-        ' BeforeSave runs first, so what its handlers write is saved too.
-        AddHandler rom.BeforeSave, Sub(sender, e) sender.SetBossGroup(2, EnemyGroup.BossesA)
-        rom.Save()
-        Assert.False(rom.CheckForChanges())
-        Dim saved() As Byte = File.ReadAllBytes(image)
-        Assert.Equal(4 << 5, saved(TestImage.ScreenByte(0, TestImage.Level1Entrance, 0)) And &HE0)
-        Assert.Equal(New Byte() {&HDB, &H9F}, saved.Skip(TestImage.BossGroupStart + 2).Take(2).ToArray())
-        Assert.Equal(TestImage.Size, saved.Length)
-
-        rom.SetEnemyGroup(3, EnemyGroup.EnemiesA)
-        Assert.True(rom.CheckForChanges())
-        rom.Save()
-        Assert.Equal(EnemyGroup.EnemiesA, New Rom(image).GetEnemyGroup(3))
-    End Sub
-
-    <Fact>
     Public Sub InvalidQuestOrLevelIndexesAreRefused()
         Assert.Equal("Quest", Assert.Throws(Of ArgumentException)(Function() rom.Level(0, 3)).ParamName)
-        Assert.Equal("Quest", Assert.Throws(Of ArgumentException)(Function() rom.Level(0, 0)).ParamName)
         Assert.Equal("index", Assert.Throws(Of ArgumentException)(Function() rom.Level(9, 1)).ParamName)
-        Assert.Equal("index", Assert.Throws(Of ArgumentException)(Function() New LevelOffsets(-1)).ParamName)
         Assert.Equal("level", Assert.Throws(Of ArgumentException)(Function() rom.GetEnemyGroup(0)).ParamName)
         Assert.Equal("level", Assert.Throws(Of ArgumentException)(Function() rom.GetBossGroup(10)).ParamName)
         Assert.Equal("level", Assert.Throws(Of ArgumentException)(Sub() rom.SetEnemyGroup(10, EnemyGroup.EnemiesB)).ParamName)

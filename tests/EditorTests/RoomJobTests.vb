@@ -47,7 +47,7 @@ Public Class RoomJobTests
     End Sub
 
     <Fact>
-    Public Sub LevelItemsLoadTheLevelAndAutomaticLoadIsKeptAcrossStarts()
+    Public Sub LevelItemsLoadTheLevelAndAutomaticLoadIsTurnedOffAndSaved()
         RunEditor(Sub(main)
                       OpenImage(main, image)
                       main.btnQ1L7.PerformClick()
@@ -72,7 +72,8 @@ Public Class RoomJobTests
                       Assert.Equal(ScreenHex(0, 1 + 16), main.lblHex.Text)
                   End Sub)
 
-        RunEditor(Sub(main) Assert.False(main.btnAutomaticLevelLoad.Checked))
+        ' Closing keeps the choice for the next start.
+        Assert.Contains("<AutomaticLevelLoad>false</AutomaticLevelLoad>", File.ReadAllText(Path.Combine(folder, "dmsettings.xml")))
     End Sub
 
     <Fact>
@@ -192,9 +193,12 @@ Public Class RoomJobTests
                       Drag(main.ItemPos1, New Point(8, 8), 32, 16)
                       Assert.Equal(New Point(7 * 16, 4 * 16), main.ItemPos1.Location)
                       main.btnSave.PerformClick()
+                      ' The saved image is the new baseline: closing asks nothing.
+                      Assert.False(PrivateField(Of Rom)(main, "CurrentRom").CheckForChanges())
                   End Sub)
 
         Dim saved() As Byte = File.ReadAllBytes(image)
+        Assert.Equal(TestImage.Size, saved.Length)
         Assert.Equal(New Byte() {&H7B, &H98}, saved.Skip(TestImage.EnemyGroupStart).Take(2).ToArray())
         Assert.Equal(New Byte() {&HDB, &HA7}, saved.Skip(TestImage.BossGroupStart).Take(2).ToArray())
         Assert.Equal(&H9A, CInt(saved(TestImage.FirstQuestRecords(0))))

@@ -70,24 +70,26 @@ namespace GameTests
         /// Runs frames until the state is reached; lore met on the way is read to its end.
         /// </summary>
         /// <summary>
-        /// Runs frames while the condition holds, 30 seconds at the most.
+        /// Runs frames while the condition holds, 30 seconds at the most; step, if given, comes
+        /// before each frame.
         /// </summary>
-        protected void RunWhile(Func<bool> condition)
+        protected void RunWhile(Func<bool> condition, Action step = null)
         {
             DateTime end = DateTime.Now.AddSeconds(30);
             while (condition() && DateTime.Now < end)
+            {
+                step?.Invoke();
                 dungeon.RunOneFrame();
+            }
         }
 
         protected void RunUntil(GameScreenplayStatus status)
         {
-            DateTime end = DateTime.Now.AddSeconds(30);
-            while (Status != status && DateTime.Now < end)
+            RunWhile(() => Status != status, () =>
             {
                 if (Status == GameScreenplayStatus.Lore && status != GameScreenplayStatus.Lore)
                     Tap(300, 100);
-                dungeon.RunOneFrame();
-            }
+            });
             Assert.Equal(status, Status);
         }
 

@@ -15,7 +15,7 @@ namespace GameTests
     /// <summary>
     /// The game's jobs as its start joins them: Dungeon is built on the activity's assets as
     /// Activity1 builds it and runs one update and draw at a time, so its UpdateGameCore feeds the
-    /// screenplay the screens' flags; a tap sets the pointer as a click does, in design pixels.
+    /// screenplay the screens' flags; a tap is a touch on the touch panel, given in design pixels.
     /// </summary>
     public class GameJobTests : GameDriver
     {
@@ -157,9 +157,10 @@ namespace GameTests
             TapButton(460, 260);
             RunUntil(GameScreenplayStatus.MapAction);
 
-            Assert.Equal(1, gameCore.player.board.Map);
+            Pair<int, int> inn = gameCore.boardManager.map.GetOrigin(1);
+            Assert.Equal((1, inn.X, inn.Y), (gameCore.player.board.Map, gameCore.player.board.worldMapPosition.X, gameCore.player.board.worldMapPosition.Y));
             Assert.Equal((int)eMSXColor.lightblue, gameCore.player.board.graphicMetadata.Color);
-            Assert.Contains(gameCore.db.CarregaListaPlayers(), saved => saved.ID == gameCore.player.ID && saved.Name == "A");
+            Assert.Contains(gameCore.db.CarregaListaPlayers(), saved => saved.ID == gameCore.player.ID && saved.Name == "A" && saved.MaxHP == gameCore.player.MaxHP);
         }
 
         [Fact]
@@ -208,6 +209,7 @@ namespace GameTests
         public void ClosingTheWindowBacksTheGameUpAndContinueRestoresIt()
         {
             // As the host starts the game: the window closes once the hero walks the map.
+            GameCore played = null;
             Activity1 activity = new Activity1();
             Instrumentation android = new Instrumentation();
             activity.GameViewSet += game =>
@@ -233,6 +235,7 @@ namespace GameTests
                     if (core.screenplay.gameStatus == GameScreenplayStatus.MapAction)
                     {
                         core.player.board.SetWorldAndMapPosition(new Pair<int, int>(9, 14));
+                        played = core;
                         game.Exit();
                     }
                 }));
@@ -246,6 +249,13 @@ namespace GameTests
             RunUntil(GameScreenplayStatus.MapAction);
             Assert.Equal(("KEPT", 1, 9, 14), (gameCore.player.Name, gameCore.player.board.Map,
                 gameCore.player.board.worldMapPosition.X, gameCore.player.board.worldMapPosition.Y));
+            Assert.Equal((played.player.ID, played.player.Gold, played.player.HP), (gameCore.player.ID, gameCore.player.Gold, gameCore.player.HP));
+            // The map comes back as it was left: its enemies, openables and the NPCs where their quests put them.
+            Assert.Equal(played.enemies.Select(e => (e.Name, e.HP, e.board.worldMapPosition.X, e.board.worldMapPosition.Y)),
+                gameCore.enemies.Select(e => (e.Name, e.HP, e.board.worldMapPosition.X, e.board.worldMapPosition.Y)));
+            Assert.Equal(played.openables.Count, gameCore.openables.Count);
+            Assert.Equal(played.nPCs.Select(n => (n.board.Map, n.board.worldMapPosition.X, n.board.worldMapPosition.Y)),
+                gameCore.nPCs.Select(n => (n.board.Map, n.board.worldMapPosition.X, n.board.worldMapPosition.Y)));
         }
 
         [Fact]
@@ -287,14 +297,16 @@ namespace GameTests
             Assert.Equal(mp - hero.magics[0].Cost, hero.MP);
             Assert.True(hero.HP > 990);
 
-            for (int i = 0; i < 200 && gameCore.enemies.Contains(enemy); i++)
+            // Each attack waits for its sound to end, so the attacks are bounded in time, not frames.
+            int xpScored = 0;
+            gameCore.ScoreLabel += e => xpScored += e.type == eScoreType.XP ? e.score : 0;
+            RunWhile(() => gameCore.enemies.Contains(enemy), () =>
             {
                 if (Status == GameScreenplayStatus.CombatMenu && MenuEntries().Count > 0)
                     TapMenu(0, 2);
-                dungeon.RunOneFrame();
-            }
+            });
             Assert.DoesNotContain(enemy, gameCore.enemies);
-            Assert.Equal(enemy.MaxHP * 10, hero.XP);
+            Assert.Equal((enemy.MaxHP * 10, enemy.MaxHP * 10), (hero.XP, xpScored));
         }
 
         [Fact]

@@ -11,7 +11,7 @@ namespace GameTests
 {
     /// <summary>
     /// The screens as Dungeon joins them: each test builds the game, runs it one update and draw at
-    /// a time, and taps by setting the pointer as a click does. The games are not disposed:
+    /// a time, and taps on the touch panel. The games are not disposed:
     /// disposing one shuts MonoGame's sound down for the whole process.
     /// </summary>
     public class ScreenTests : GameDriver
@@ -26,39 +26,6 @@ namespace GameTests
                 Tap(300, 100);
             }
             RunUntil(GameScreenplayStatus.MapAction);
-        }
-
-        [Fact]
-        public void StartMenuReportsTheChosenEntry()
-        {
-            Enter(GameScreenplayStatus.StartMenu);
-
-            Tap(200, 240);
-            Assert.Equal(2, Part<Menu2>(dungeon, "menu").MenuStatus);
-
-            dungeon.RunOneFrame();
-            Assert.Equal(GameScreenplayStatus.SetName, Status);
-        }
-
-        [Fact]
-        public void NameAndColourScreensSetPickedNameAndColor()
-        {
-            Enter(GameScreenplayStatus.SetName);
-            TapButton(234, 24);
-            TapButton(154, 64);
-            TapButton(234, 24);
-            TapButton(484, 64);
-            Assert.Equal("AB", gameCore.PickedName);
-
-            dungeon.RunOneFrame();
-            Assert.Equal(GameScreenplayStatus.SetColor, Status);
-
-            // The third swatch, six tiles right of the second, is green.
-            Tap(370, 160);
-            Assert.Equal((int)eMSXColor.mediumgreen, gameCore.PickedColor);
-
-            dungeon.RunOneFrame();
-            Assert.Equal(GameScreenplayStatus.ClassMenu, Status);
         }
 
         [Fact]

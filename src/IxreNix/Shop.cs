@@ -14,10 +14,11 @@ namespace IxreNix
         public const int PricePerPoint = 10;
         private static readonly eItemType[] goodsTypes = { eItemType.Potion, eItemType.Weapon, eItemType.Armor, eItemType.Shield };
         /// <summary>
-        /// The floor in front of the counter (row 8), where bought goods are laid down, out of the
-        /// two tiles round the exit (15,18) within which a tap goes to the exit.
+        /// The floor in front of the counter (row 8), just below the showcase drawn over it (rows 8
+        /// to 11), where bought goods are laid down, out of the two tiles round the exit (15,18)
+        /// within which a tap goes to the exit.
         /// </summary>
-        private static readonly Pair<int, int> counter = new Pair<int, int>(15, 9);
+        private static readonly Pair<int, int> counter = new Pair<int, int>(15, 12);
         private List<Item> goods;
 
         public List<Item> inventory

@@ -67,9 +67,6 @@ namespace GameTests
         }
 
         /// <summary>
-        /// Runs frames until the state is reached; lore met on the way is read to its end.
-        /// </summary>
-        /// <summary>
         /// Runs frames while the condition holds, 30 seconds at the most; step, if given, comes
         /// before each frame.
         /// </summary>
@@ -83,6 +80,9 @@ namespace GameTests
             }
         }
 
+        /// <summary>
+        /// Runs frames until the state is reached; lore met on the way is read to its end.
+        /// </summary>
         protected void RunUntil(GameScreenplayStatus status)
         {
             RunWhile(() => Status != status, () =>

@@ -42,7 +42,6 @@ namespace GameTests
             dungeon.IsFixedTimeStep = false;
             gameCore = Part<GameCore>(dungeon, "gameCore");
             dungeon.RunOneFrame();
-            Arrow.LeftClick = false;
         }
 
         protected static T Part<T>(object owner, string name)

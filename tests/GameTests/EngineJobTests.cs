@@ -48,6 +48,26 @@ namespace GameTests
         }
 
         /// <summary>
+        /// The first tile of the board that leads to the given map.
+        /// </summary>
+        public static Pair<int, int> Exit(BoardMap board, int map)
+        {
+            return Enumerable.Range(0, board.mapWidth * board.mapHeight)
+                .Select(i => new Pair<int, int>(i % board.mapWidth, i / board.mapWidth))
+                .First(tile => board.TransitionTo(tile) == map);
+        }
+
+        /// <summary>
+        /// The door icon shown on an exit, tapped (released), and one frame.
+        /// </summary>
+        public static void ThroughTheDoor(GameCore gameCore)
+        {
+            gameCore.overlayManager.UpdateOverlayDoor();
+            gameCore.overlayManager.overlays.Find(o => o.type == OverlayType.door).Active = false;
+            Frame(gameCore);
+        }
+
+        /// <summary>
         /// A new hero who leaves the character screen and walks the first map.
         /// </summary>
         public static GameCore NewHeroOnMap(string name)
@@ -90,10 +110,8 @@ namespace GameTests
             MapTransition exit = gameCore.boardManager.map.transitions.Find(t => t.map > 1);
             gameCore.player.board.SetWorldAndMapPosition(exit.location);
             gameCore.UpdatePlayerSurroundings();
-            gameCore.overlayManager.UpdateOverlayDoor();
-            gameCore.overlayManager.overlays.Find(o => o.type == OverlayType.door).Active = false;
 
-            Engine.Frame(gameCore);
+            Engine.ThroughTheDoor(gameCore);
 
             Assert.Equal(GameScreenplayStatus.MapTransition, gameCore.screenplay.gameStatus);
             Assert.Equal(exit.map, gameCore.player.board.Map);

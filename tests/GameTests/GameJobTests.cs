@@ -87,10 +87,7 @@ namespace GameTests
         /// </summary>
         private Pair<int, int> Exit(int map)
         {
-            BoardMap board = gameCore.boardManager.map;
-            return Enumerable.Range(0, board.mapWidth * board.mapHeight)
-                .Select(i => new Pair<int, int>(i % board.mapWidth, i / board.mapWidth))
-                .First(tile => board.TransitionTo(tile) == map);
+            return Engine.Exit(gameCore.boardManager.map, map);
         }
 
         /// <summary>
@@ -603,23 +600,14 @@ namespace GameTests
         public void RoomAndShopDoorsSoundTheWayInAndOut()
         {
             GameCore gameCore = Engine.NewHeroOnMap("DOORMAN");
-            BoardMap board = gameCore.boardManager.map;
-            Action throughTheDoor = () =>
-            {
-                gameCore.overlayManager.UpdateOverlayDoor();
-                gameCore.overlayManager.overlays.Find(o => o.type == OverlayType.door).Active = false;
-                Engine.Frame(gameCore);
-            };
             foreach (MapsNome inside in new[] { MapsNome.Room, MapsNome.Shop })
             {
-                int door = Enumerable.Range(0, board.mapWidth * board.mapHeight)
-                    .First(i => board.TransitionTo(new Pair<int, int>(i % board.mapWidth, i / board.mapWidth)) == (int)inside);
-                gameCore.player.board.SetWorldAndMapPosition(new Pair<int, int>(door % board.mapWidth, door / board.mapWidth));
-                throughTheDoor();
+                gameCore.player.board.SetWorldAndMapPosition(Engine.Exit(gameCore.boardManager.map, (int)inside));
+                Engine.ThroughTheDoor(gameCore);
                 Assert.Equal(((int)inside, true, false), (gameCore.player.board.Map, gameCore.playEnter, gameCore.playExit));
                 gameCore.playEnter = false;
                 Engine.Frame(gameCore);
-                throughTheDoor();
+                Engine.ThroughTheDoor(gameCore);
                 Assert.Equal((1, false, true), (gameCore.player.board.Map, gameCore.playEnter, gameCore.playExit));
                 gameCore.playExit = false;
                 Engine.Frame(gameCore);

@@ -327,7 +327,7 @@ Namespace DungeonMaster
                     stairIcons(index).ShowAt(stair)
                     _Rom.Screen(_underworldMapIndex, stair.Value).ToStairDescriptor.ClearData()
                     Dim stairData As Rom.StairDescriptor = _Rom.Screen(_underworldMapIndex, stair.Value).ToStairDescriptor
-                    Dim args As New EditStairDataEventArgs(clickedStairsIndex, stairData)
+                    Dim args As New EditStairDataEventArgs(index, stairData)
                     RaiseEvent EditStairData(Me, args)
                     Exit For
                 End If

@@ -146,7 +146,9 @@ Public Class ImgToggler
     Protected Overrides Sub OnInvalidated(ByVal e As System.Windows.Forms.InvalidateEventArgs)
         ' Draws the buffer at once instead of waiting for a Paint message. The base method is not
         ' called, so Invalidated subscribers are not notified.
-        Me.CreateGraphics.DrawImageUnscaled(Me.BGImage, 0, 0)
+        Using g As Graphics = Me.CreateGraphics
+            g.DrawImageUnscaled(Me.BGImage, 0, 0)
+        End Using
     End Sub
 
     Protected Overrides Sub OnPaintBackground(ByVal pevent As System.Windows.Forms.PaintEventArgs)

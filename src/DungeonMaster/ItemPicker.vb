@@ -86,6 +86,7 @@ Public Class ItemPicker
     End Sub
 
     Protected Overrides Sub OnHandleCreated(ByVal e As System.EventArgs)
+        MyBase.OnHandleCreated(e)
         ' A recreated handle needs new graphics, so the old object is released first.
         If _Graphics Is Nothing = False Then
             _Graphics.Dispose()

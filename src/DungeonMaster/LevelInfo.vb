@@ -209,14 +209,15 @@ Namespace DungeonMaster
                     Pointer += 1
                 Else
                     For i As Integer = 0 To RunLength - 1
-                        ' IndexOutOfRangeException is swallowed and the loop continues. Any other
-                        ' error is wrapped as "Error in map data."
+                        ' A cell off the 8 by 4 grid is dropped, its byte passed over, and the loop
+                        ' continues. Any other error is wrapped as "Error in map data."
                         Try
                             Result(XPos, YPos) = _Data(Pointer)
                             Pointer += 1
                             XPos += XTileMod
                             YPos += YTileMod
                         Catch e As System.IndexOutOfRangeException
+                            Pointer += 1
                         Catch E As Exception
                             Throw New Exception("Error in map data.", E)
                         End Try

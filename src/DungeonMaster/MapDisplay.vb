@@ -228,8 +228,8 @@ Public Class MapDisplay
     End Sub
     Public Sub AddTile()
 
-        ' A piece holds at most 8 bytes, one per grid column.
-        If MapItem.Length < 8 Then
+        ' A piece holds at most one byte per grid cell it crosses: 8 across, 4 down.
+        If MapItem.Length < If(MapItem.Vertical, 4, 8) Then
             MapItem.AddByte()
             ResizeToFitData()
             ReDraw()

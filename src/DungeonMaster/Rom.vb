@@ -22,7 +22,7 @@ Public Class Rom
     Private Layouts As RomBlock
     Private Map As RomBlock
     ''' <summary>
-    ''' Lazily decoded combos, 10 tables of 16. Each entry holds 7 tile values.
+    ''' Lazily decoded combos, room for 10 tables of 16. Each entry holds 7 tile values.
     ''' </summary>
     Private Combos(159)() As Byte
     Private _FileName As String
@@ -851,9 +851,9 @@ Public Class Rom
 
     Public ReadOnly Property Combo(ByVal Index As Integer) As Byte()
         Get
-            ' Indices above 159 fall back to combo 0. A decoded combo is cached and not rebuilt
-            ' from ComboData afterwards.
-            If Index > 159 Then Return Combo(0)
+            ' Indices past the five tables (above 79) fall back to combo 0. A decoded combo is
+            ' cached and not rebuilt from ComboData afterwards.
+            If Index > 5 * 16 - 1 Then Return Combo(0)
             If Combos(Index) Is Nothing Then Combos(Index) = GetCombo(Index \ 16, Index Mod 16)
             Return Combos(Index)
         End Get

@@ -20,7 +20,10 @@ Public Class frmEnemy
 	''' </summary>
 	Shared Sub New()
 		Dim s As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream("DungeonMaster.EnemyList.bmp")
-		bEnemySrc = New Bitmap(s)
+		' A copy, since a bitmap read from a stream needs that stream for its whole life.
+		Using source As New Bitmap(s)
+			bEnemySrc = New Bitmap(source)
+		End Using
 		s.Close()
 	End Sub
 

@@ -93,7 +93,7 @@ Partial Class frmLevel
         '
         Me.AutoScale = False
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
-        Me.ClientSize = New System.Drawing.Size(408, 302)
+        Me.ClientSize = New System.Drawing.Size(408, 360)
         Me.Controls.Add(Me.radBoss)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.radCompass)

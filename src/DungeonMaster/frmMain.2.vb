@@ -174,10 +174,11 @@ Partial Public Class frmMain
 
         ' The map cell under the current screen holds a level number where 0 means none.
         ' Subtracting 1 turns 0 into -1 (replaced by level 0 here) and maps the value 11 to 10,
-        ' which falls back to the previous level index. Example: screen 37 reads column 5, row 2.
+        ' which marks the current level, so its index is kept. Example: screen 37 reads column 5,
+        ' row 2.
         Dim tempLevel As Integer = CompositeMap.GetMapData(CurrentScreenIndex Mod 16, CurrentScreenIndex \ 16) - 1
         If tempLevel = 10 Then
-            tempLevel = CurrentLevelIndex - 1
+            tempLevel = CurrentLevelIndex
         ElseIf tempLevel = -1 Then
             tempLevel = 0
         End If

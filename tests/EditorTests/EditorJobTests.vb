@@ -76,6 +76,8 @@ Public Class EditorJobTests
                         ' two cells right and one down, its first entrance to (3,2).
                         Raise(main.CompositeMap, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 10 * 8 + 3, 6 * 8 + 3, 0))
                         Dim menu As ContextMenuStrip = main.CompositeMap.ContextMenuStrip
+                        Dim edited As New List(Of Integer)
+                        AddHandler main.CompositeMap.EditStairData, Sub(sender, e) edited.Add(e.Index)
                         menu.Show(main.CompositeMap, New Point(10 * 8 + 3, 6 * 8 + 3))
                         AnswerStairForm(main, Sub(stairs)
                                                   Assert.Equal("00 01 55 3E 03 00", stairs.Text)
@@ -87,6 +89,7 @@ Public Class EditorJobTests
                         Dim icon As Control = main.CompositeMap.Controls.OfType(Of CompositeMapStairIcon)().Single(Function(i) i.StairIndex = 2)
                         Assert.True(icon.Visible)
                         Assert.Equal(New Point(80, 48), icon.Location)
+                        Assert.Equal({2}, edited)
 
                         ' Edit: an item room holding item 19 (column 3, row 2 of the item sheet).
                         Raise(icon, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0))

@@ -76,6 +76,10 @@ Public Class EditorRuleTests
         map.WriteBackToROM()
         Assert.Empty(level.GetLevelMap().GetItems)
         Assert.True(level.ExtractLevelMap().Cast(Of Byte)().All(Function(cell) cell = &H24))
+        ' A run past the last column drops its last cell, and the run after it is still read.
+        Dim runs() As Byte = {&H20, &H68, 3, &H67, &H67, &H67, &H20, &H82, &H41, &HFB, &HFF}
+        runs.CopyTo(data, record + &H26)
+        Assert.Equal({&H67, &HFB}, {level.ExtractLevelMap()(7, 0), level.ExtractLevelMap()(0, 1)}.Select(Function(b) CInt(b)).ToArray())
 
         ' Second-quest levels have their own room for the list; a position past the grid is refused.
         Assert.Equal(18 - 4, New LevelInfo(data, New LevelOffsets(0), 0, 2).GetLevelMap().SizeLeft)

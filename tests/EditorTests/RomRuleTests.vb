@@ -121,6 +121,8 @@ Public Class RomRuleTests
         Assert.Equal("level", Assert.Throws(Of ArgumentException)(Function() rom.GetBossGroup(10)).ParamName)
         Assert.Equal("level", Assert.Throws(Of ArgumentException)(Sub() rom.SetEnemyGroup(10, EnemyGroup.EnemiesB)).ParamName)
         Assert.Equal("level", Assert.Throws(Of ArgumentException)(Sub() rom.SetBossGroup(0, EnemyGroup.BossesB)).ParamName)
+        ' A layout column past the five combo tables draws combo 0.
+        Assert.Equal(rom.Combo(0), rom.Combo(80))
         ' Unknown group bytes read as UNKNOWN and survive writing UNKNOWN back.
         Dim data() As Byte = {1, 2}
         Assert.Equal(EnemyGroup.UNKNOWN, EnemyGroupValues.ReadGroup(data, 0))

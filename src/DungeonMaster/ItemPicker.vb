@@ -42,6 +42,9 @@ Public Class ItemPicker
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            If _Graphics Is Nothing = False Then
+                _Graphics.Dispose()
+            End If
         End If
         MyBase.Dispose(disposing)
     End Sub

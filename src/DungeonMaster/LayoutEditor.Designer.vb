@@ -9,6 +9,10 @@ Partial Class LayoutEditor
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        If disposing Then
+            gRenderedLayout.Dispose()
+            __gComboPaletteImage.Dispose()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 

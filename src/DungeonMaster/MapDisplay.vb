@@ -307,6 +307,9 @@ Public Class MapDisplay
     End Sub
     Public Sub Detatch()
         Form.Controls.Remove(Container)
+        gDisplay.Dispose()
+        Display.Image.Dispose()
+        Container.Dispose()
     End Sub
 
 End Class

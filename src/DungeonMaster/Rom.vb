@@ -919,6 +919,9 @@ Public Class Rom
         If b Then
             Exit Sub
         End If
+        For i As Integer = 0 To 63
+            DiscardMipmap(i)
+        Next
         GC.SuppressFinalize(Me)
         b = True
     End Sub

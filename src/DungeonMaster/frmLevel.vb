@@ -41,6 +41,7 @@ Public Class frmLevel
         Dim MapForm As New frmMap
         MapForm.Map = _Level.GetLevelMap
         MapForm.ShowDialog()
+        MapForm.Dispose()
         DisplayInfo()
     End Sub
 

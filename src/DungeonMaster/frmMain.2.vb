@@ -239,7 +239,10 @@ Partial Public Class frmMain
     Public Shared Function GetResourceImage(ByVal Name As String) As Bitmap
         Dim stream As Stream = _
             System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("DungeonMaster." + Name + ".bmp")
-        GetResourceImage = New Bitmap(stream)
+        ' A copy, since a bitmap read from a stream needs that stream for its whole life.
+        Using source As New Bitmap(stream)
+            GetResourceImage = New Bitmap(source)
+        End Using
         stream.Close()
     End Function
 

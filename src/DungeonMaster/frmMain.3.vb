@@ -348,6 +348,8 @@ Partial Public Class frmMain
         ' Work on a copy so that making black transparent does not change picMap's own image.
         Dim Map As New Bitmap(picMap.Image)
         Map.MakeTransparent(Color.Black)
+        ' The copy made last time is released; the level map itself stays.
+        If picSubmapOffset.Image IsNot Nothing AndAlso picSubmapOffset.Image IsNot bLevelMap Then picSubmapOffset.Image.Dispose()
         picSubmapOffset.Image = Map
 
         'Subscreen map
@@ -426,6 +428,7 @@ Partial Public Class frmMain
         Dim f As New frmMap
         f.Map = CurrentLevel.GetLevelMap
         f.ShowDialog()
+        f.Dispose()
         DisplayLevelInfo()
         DrawMap()
     End Sub
@@ -772,7 +775,8 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub frmMain_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-        ToolStrip1.Enabled = True
+        ' The toolbar stays off while the file-changed panel waits for Reload or Ignore.
+        ToolStrip1.Enabled = Not FileChangedPanel.Visible
     End Sub
 
 End Class

@@ -84,8 +84,8 @@ Public Class frmMap
         If SelectedEntry Is Nothing Then Return
         _Map.RemoveItem(SelectedEntry.MapItem)
         SelectedEntry.Detatch()
-        UpdateFreeSpace()
         SelectedEntry = Nothing
+        UpdateFreeSpace()
     End Sub
 
     Private Sub UpdateFreeSpace()

@@ -116,6 +116,8 @@ namespace IxreNix
         private static Item RestoreItem(ItemBackupData i)
         {
             Item item = ItemFactory.GenerateItemFromBackup(new Pair<int, int>(i.PositionX, i.PositionY), (eItem)i.ItemID, (eItemType)i.TypeID);
+            item.Name = i.Name;
+            item.Value = i.Value;
             item.board.Map = i.Map;
             return item;
         }

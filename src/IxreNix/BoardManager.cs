@@ -212,12 +212,13 @@ namespace IxreNix
         }
 
         /// <summary>
-        /// Scans the piece's own footprint, not the tiles beyond its right edge.
+        /// Scans the piece's own footprint and the column just beyond its right edge, over every
+        /// row it covers.
         /// </summary>
         public bool SurroundingTransitionRight(BoardElementMobile bem)
         {
             for (int j = 0; j < bem.graphicMetadata.Size.Y; j++)
-                for (int i = 0; i < bem.graphicMetadata.Size.X; i++)
+                for (int i = 0; i <= bem.graphicMetadata.Size.X; i++)
                     if (map.TransitionTo(new Pair<int, int>(bem.worldMapPosition.X + i, bem.worldMapPosition.Y + j)) != -1)
                         return true;
             return false;

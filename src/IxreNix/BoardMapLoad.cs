@@ -150,7 +150,7 @@ namespace IxreNix
                     {
                         //IS 1 AND TILE UNDER IS 0
                         //CAN BE A START FOOR
-                        if (i > 0 && i < 29 && bm.tiles[i + 1][j] == 0 && Dice.d4() > 1)
+                        if (i > 0 && i < bm.tiles.Count - 1 && bm.tiles[i + 1][j] == 0 && Dice.d4() > 1)
                         {
                             //FLOOR UP => 10
                             bm.tiles[i][j] = 10;
@@ -267,7 +267,7 @@ namespace IxreNix
             bm.CurrentMap = Convert.ToInt32(filename.Replace("MAP", "").Replace(".txt", ""));
             auxTMinicio = true;
             FieldName fieldFlag = FieldName.NONE;
-            StreamReader sr = new StreamReader(GameCore.Assets.Open("Content/maps/" + filename));
+            using StreamReader sr = new StreamReader(GameCore.Assets.Open("Content/maps/" + filename));
             bm.transitions.Clear();
             bm.blockeds.Clear();
             bm.enemies.Clear();

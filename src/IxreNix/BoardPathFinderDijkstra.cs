@@ -48,12 +48,15 @@ namespace IxreNix
 		List<Pair<int, int>>				lPosicoesTarget = new List<Pair<int, int>>();
 
 		/// <summary>
-		/// Seeds the queue with the start at weight 0 and Idle, and makes the target on top of the
-		/// stack a goal.
+		/// Clears what an earlier search left, seeds the queue with the start at weight 0 and Idle,
+		/// and makes the target on top of the stack a goal.
 		/// </summary>
 		private	void Inicializa(BoardElementMobile 					bem)
 		{
 			iteracoes = 0;
+			qPassos.Clear();
+			visitados.Clear();
+			lPosicoesTarget.Clear();
 
 			Pair<int, int>	pi = (Pair<int, int>)bem.worldMapPosition.Clone();
 			qPassos.Enqueue(new Passo(0, pi, Movement.Idle));

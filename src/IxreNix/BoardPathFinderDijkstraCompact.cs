@@ -42,6 +42,8 @@ namespace IxreNix
 		private	void Inicializa(BoardElementMobile 					bem)
 		{
 			iteracoes = 0;
+			qPassos.Clear();
+			visitados.Clear();
 
 			Pair<int, int>	pi = (Pair<int, int>)bem.compactWorldMapPosition.Clone();
 			qPassos.Enqueue(new Passo(0, pi, Movement.Idle));

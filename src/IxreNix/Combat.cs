@@ -32,6 +32,7 @@ namespace IxreNix
         static Enemy SelectHostile()
         {
             Enemy hostile = new Enemy();
+            isBoss = false;
             if (p.board.Surroundings[0].Item1 == BoardElementType.Boss || p.board.Surroundings[0].Item1 == BoardElementType.Enemy)
             {
                 isBoss = p.board.Surroundings[0].Item1 == BoardElementType.Boss;
@@ -107,9 +108,9 @@ namespace IxreNix
         {
             if (!p.Alive) return;
             int damageInflicted = 0;
-            // Enemy hits when d20 + enemy Attack + player Defense exceeds 20 + player Level;
-            // player Defense raises the total here.
-            if (Dice.d20() + h.Attack + p.Defense > 20 + p.Level)
+            // Enemy hits when d20 + enemy Attack exceeds player Defense + player Level, so a
+            // higher Defense is hit less often.
+            if (Dice.d20() + h.Attack > p.Defense + p.Level)
             {
                 damageInflicted = Dice.ResolveDice(h.Damage);
                 p.InflictedDamage(damageInflicted);

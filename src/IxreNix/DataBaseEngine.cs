@@ -289,9 +289,7 @@ namespace IxreNix
             data.Value = item.Value;
             data.TypeID = item.itemType.ItemTypeID;
             data.TypeIsUsable = item.itemType.IsUsable;
-            // The same property is set in the line above, so only IsEquip ends up stored in
-            // TypeIsUsable.
-            data.TypeIsUsable = item.itemType.IsEquip;
+            data.TypeIsEquip = item.itemType.IsEquip;
             data.TypeName = item.itemType.Name;
             data.Map = item.board.Map;
             data.PositionX = item.board.worldMapPosition.X;

@@ -44,7 +44,7 @@ namespace IxreNix
 			return enemy;
 		}
 		/// <summary>
-		/// Damage grows by level, but level 9 and levels outside 0 to 10 fall back to 1d2.
+		/// Damage grows by level; levels outside 0 to 10 fall back to 1d2.
 		/// </summary>
 		private string ResolveDamage(int level)
 		{
@@ -69,7 +69,7 @@ namespace IxreNix
 				case 8:
 					return "1d10";
 				case 9:
-					return "1d2";
+					return "1d10+1";
 				case 10:
 					return "1d20";
 				default:

@@ -481,7 +481,7 @@ namespace IxreNix
             // Stored for the loaders that add quests to gameCore.quests, so it must be set before
             // any line is parsed.
             gameCore = gc;
-            StreamReader file = new StreamReader(gameCore.assets.Open("Content/" + filename));
+            using StreamReader file = new StreamReader(gameCore.assets.Open("Content/" + filename));
             while (!file.EndOfStream)
             {
                 string content = file.ReadLine();

@@ -252,7 +252,7 @@ namespace IxreNix
         public static void LoadGraphicFile(GameCore gc, String filename)
         {
             gameCore = gc;
-            StreamReader dataFile = new StreamReader(gameCore.assets.Open("Content/" + filename));//path do ficheiro a abrir
+            using StreamReader dataFile = new StreamReader(gameCore.assets.Open("Content/" + filename));//path do ficheiro a abrir
             while (!dataFile.EndOfStream)
             {
                 String line = dataFile.ReadLine();

@@ -32,8 +32,8 @@ namespace IxreNix
 				{ 
 					if (gameCore.player.items.Exists(l => l.ID == 11 || l.ID == 13))
 					{ 
-						// Dice.d4()-1 gives 0 to 3 per tick, and nothing here clamps HP, so it can
-						// end above MaxHP by up to 2.
+						// Dice.d4()-1 gives 0 to 3 per tick; the HP setter keeps HP at or below
+						// MaxHP.
 						gameCore.player.HP += Dice.d4()-1;
 					}
 				}

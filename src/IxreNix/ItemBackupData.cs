@@ -15,6 +15,7 @@ namespace IxreNix
         public int Value { get; set; }
         public int TypeID { get; set; }
         public bool TypeIsUsable { get; set; }
+        public bool TypeIsEquip { get; set; }
         public string TypeName { get; set; }
         public int Map { get; set; }
         public int PositionX { get; set; }

@@ -7,7 +7,7 @@ namespace IxreNix
     {
         public static Item GenerateItemFromSaveFile(int id)
         {
-            return null;
+            return GenerateItemFromBackup(new Pair<int, int>(), (eItem)id, ItemType.GetItemType((eItem)id));
         }
 
         /// <summary>

@@ -61,7 +61,8 @@ namespace IxreNix
 
         /// <summary>
         /// Each chunk is one line of up to cols characters, cut at the last space so no word is
-        /// split. The space stays at the end of the chunk.
+        /// split. The space stays at the end of the chunk. A chunk with no space, a word longer
+        /// than a line, is cut at cols.
         /// </summary>
         private void SetLines(int cols)
         {
@@ -73,8 +74,7 @@ namespace IxreNix
                 {
                     String sub1 = sub.Substring(0, cols);
                     int i = 0;
-                    // A chunk with no space at all runs down to an empty string and then throws.
-                    while (!sub1.EndsWith(" "))
+                    while (!sub1.EndsWith(" ") && sub1.Contains(" "))
                     {
                         i++;
                         sub1 = sub1.Substring(0, cols - i);

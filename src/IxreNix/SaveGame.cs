@@ -9,8 +9,8 @@ namespace IxreNix
 {
     /// <summary>
     /// The whole object is serialized by XmlSerializer, so only public fields (savePlayer,
-    /// inventory, quests, lores, mapPosition) reach the file; gc, path and ser are private and are
-    /// not written.
+    /// inventory, equipment, quests, lores, mapPosition) reach the file; gc, path and ser are
+    /// private and are not written.
     /// </summary>
     [Serializable]
     public class SaveGame
@@ -19,6 +19,7 @@ namespace IxreNix
         string path = AppDomain.CurrentDomain.BaseDirectory;
         public SavePlayer savePlayer = new SavePlayer();
         public List<SaveItem> inventory = new List<SaveItem>();
+        public List<string> equipment = new List<string>();
         public List<QuestStatus> quests = new List<QuestStatus>();
         public List<SaveLore> lores = new List<SaveLore>();
         public SaveMapPosition mapPosition = new SaveMapPosition();
@@ -56,8 +57,11 @@ namespace IxreNix
 
             for (int i = 0; i < gc.player.inventory.Count; i++)
             {
-                inventory.Add(new SaveItem(gc.player.inventory[i].ID));
+                inventory.Add(new SaveItem(gc.player.inventory[i].ID, gc.player.inventory[i].Uid));
             }
+            // Each item keeps its Uid in Info, and equipment holds the Uid of the item in each
+            // slot, null for an empty one, in allEquip order, so load finds the worn items again.
+            equipment = gc.player.equip.allEquip.ConvertAll(e => e == null ? null : e.Uid);
 
             foreach (var q in gc.quests)
             {
@@ -97,10 +101,10 @@ namespace IxreNix
         /// </summary>
         public SaveGame LoadPlayerFile(string filename)
         {
-            FileStream ReadFileStream = new FileStream(path + filename, FileMode.Open, FileAccess.Read, FileShare.Read);
+            using FileStream ReadFileStream = new FileStream(path + filename, FileMode.Open, FileAccess.Read, FileShare.Read);
             // DTD processing is prohibited and no resolver is set, so the save file cannot pull in
             // external entities.
-            XmlReader reader = XmlReader.Create(ReadFileStream, new XmlReaderSettings { DtdProcessing = DtdProcessing.Prohibit, XmlResolver = null });
+            using XmlReader reader = XmlReader.Create(ReadFileStream, new XmlReaderSettings { DtdProcessing = DtdProcessing.Prohibit, XmlResolver = null });
             SaveGame sg = (SaveGame)ser.Deserialize(reader);
             ReadFileStream.Close();
             return sg;
@@ -138,17 +142,19 @@ namespace IxreNix
 
             // Walks the level table until the first level whose NextLevelXP exceeds the saved XP.
             // Example: thresholds 100, 250, 500 and XP 300 stop at index 2. XP at or above the
-            // last threshold runs past the list end.
+            // last threshold stops at the last level.
             int j = 0;
 
-            while (GameContent.classes[savePlayer.ClassID].levels[j].NextLevelXP <= gc.player.XP) { j++; };
+            while (j < GameContent.classes[savePlayer.ClassID].levels.Count - 1 && GameContent.classes[savePlayer.ClassID].levels[j].NextLevelXP <= gc.player.XP) { j++; };
 
             gc.player.Level = GameContent.classes[savePlayer.ClassID].levels[j].LevelMetadataID;
             gc.player.NextLevelXP = GameContent.classes[savePlayer.ClassID].levels[j].NextLevelXP;
 
             foreach (var i in inventory)
             {
-                gc.player.inventory.Add(ItemFactory.GenerateItemFromSaveFile(i.ItemID));
+                Item saved = ItemFactory.GenerateItemFromSaveFile(i.ItemID);
+                saved.Uid = i.Info;
+                gc.player.inventory.Add(saved);
             }
 
             // Only spells for the class at exactly the current level are added, not those of lower
@@ -163,30 +169,30 @@ namespace IxreNix
             gc.player.board.Map = mapPosition.CurrentMap;
             gc.player.board.SetWorldAndMapPosition(mapPosition.Position);
 
-            // Equipment slots are matched by Uid against the rebuilt inventory; allEquip indices
-            // are 0 head, 1 body, 2 right hand, 3 left hand.
-            Item item = gc.player.inventory.Find(i => i.Uid == gc.player.equip.Body.Uid);
+            // Equipment slots are matched by their saved Uids against the rebuilt inventory;
+            // allEquip indices are 0 head, 1 body, 2 right hand, 3 left hand.
+            Item item = gc.player.inventory.Find(i => i.Uid == equipment[1]);
             if (item != null)
             {
                 gc.player.equip.Body = (Armor)item;
                 gc.player.equip.allEquip[1] = item;
             }
 
-            item = gc.player.inventory.Find(i => i.Uid == gc.player.equip.Head.Uid);
+            item = gc.player.inventory.Find(i => i.Uid == equipment[0]);
             if (item != null)
             {
                 gc.player.equip.Head = (Helmet)item;
                 gc.player.equip.allEquip[0] = item;
             }
 
-            item = gc.player.inventory.Find(i => i.Uid == gc.player.equip.LeftHand.Uid);
+            item = gc.player.inventory.Find(i => i.Uid == equipment[3]);
             if (item != null)
             {
                 gc.player.equip.LeftHand = (Shield)item;
                 gc.player.equip.allEquip[3] = item;
             }
 
-            item = gc.player.inventory.Find(i => i.Uid == gc.player.equip.RightHand.Uid);
+            item = gc.player.inventory.Find(i => i.Uid == equipment[2]);
             if (item != null)
             {
                 gc.player.equip.RightHand = (Weapon)item;

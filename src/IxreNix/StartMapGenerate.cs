@@ -14,8 +14,7 @@ namespace IxreNix
 
         /// <summary>
         /// A maze of width by height tiles: the maze of width/2 by height/2 cells, each cell and
-        /// each wall between cells one tile, cut to that size. GenerateRandomMap looks for its
-        /// entry and exit in rows 1 to 28, so random maps are 30 rows high.
+        /// each wall between cells one tile, cut to that size.
         /// </summary>
         public static List<List<int>> StartMap(int width, int height)
         {

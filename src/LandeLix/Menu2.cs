@@ -86,6 +86,7 @@ namespace LandeLix
     public void SetupMenu(string[] items, MenuType menuType)
     {
       this.caption = "";
+      this.menuType = menuType;
       lMenuItem.Clear();
 
       // Rows are 64 high, stacked from startY. A list of more than two starts higher so it stays
@@ -112,6 +113,7 @@ namespace LandeLix
     public void SetupMenu(MenuItem[] items, MenuType menuType, string caption)
     {
       this.caption = caption;
+      this.menuType = menuType;
       lMenuItem.Clear();
 
       var startY = (items.Length > 2) ? 86 : 120;

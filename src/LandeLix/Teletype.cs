@@ -27,7 +27,7 @@ namespace LandeLix
 		{
 			this.game = game;
 			this.spriteBatch = spriteBatch;
-			spriteSolid = sprite;
+			spriteSolid = spriteTransparent = sprite;
 		}
 
 		public void DrawString(string content, Vector2 position)

@@ -116,11 +116,139 @@ namespace GameTests
 
                 map.LoadMapFile("MAP90.txt");
                 Assert.Equal(first, map.tiles);
+
+                // A map lower than 30 rows.
+                File.WriteAllText(Path.Combine(root, "Content", "maps", "MAP91.txt"),
+                    "TRANSITION\n1 1 1\n1 1 3\nBLOCK\n1 9\nMAP\nRANDOM 20 20\n");
+                BoardMap low = new BoardMap();
+                low.LoadMapFile("MAP91.txt");
+                Assert.Equal((20, 20), (low.mapWidth, low.mapHeight));
             }
             finally
             {
                 GameCore.Assets = assets;
             }
+        }
+
+        [Fact]
+        public void TransitionJustRightOfAPieceIsSeenOnItsRight()
+        {
+            BoardManager boardManager = new BoardManager();
+            BoardElementMobile piece = new BoardElementMobile();
+            piece.graphicMetadata.Size = new Pair<int, int>(2, 2);
+            piece.SetWorldAndMapPosition(new Pair<int, int>(5, 5));
+            boardManager.map.transitions.Add(new MapTransition(3, new Pair<int, int>(7, 6)));
+
+            Assert.True(boardManager.SurroundingTransitionRight(piece));
+            Assert.False(boardManager.SurroundingTransitionLeft(piece));
+        }
+
+        [Fact]
+        public void PathFindersSearchAfreshOnEachCall()
+        {
+            BoardManager boardManager = new BoardManager();
+            BoardMap map = boardManager.map;
+            map.mapWidth = map.mapHeight = 20;
+            for (int y = 0; y < 20; y++)
+                map.tiles.Add(new List<int>(new int[20]));
+            for (int y = 0; y < 5; y++)
+                map.compactTiles.Add(new List<int>(new int[5]));
+            BoardElementMobile hero = new BoardElementMobile();
+            hero.graphicMetadata.Size = new Pair<int, int>(1, 1);
+            hero.SetWorldAndMapPosition(new Pair<int, int>(5, 5));
+            boardManager.colliders.Add(hero);
+            BoardPathFinderDijkstra tiles = new BoardPathFinderDijkstra(boardManager);
+            BoardPathFinderDijkstraCompact cells = new BoardPathFinderDijkstraCompact(boardManager);
+            Func<int, int, Func<BoardElementMobile, Movement>, Movement> toward = (x, y, finder) =>
+            {
+                hero.target.Clear();
+                hero.target.Enqueue(new Pair<int, int>(x, y));
+                return finder(hero);
+            };
+
+            Assert.Equal(Movement.Up, toward(5, 2, tiles.DoIt));
+            Assert.Equal(Movement.Left, toward(4, 5, tiles.DoIt));
+            Assert.Equal(Movement.Right, toward(13, 5, cells.DoIt));
+            Assert.Equal(Movement.Left, toward(1, 5, cells.DoIt));
+        }
+
+        [Fact]
+        public void DefenseWardsOffHitsLevelNineHitsHarderAndAFallenBossLeavesNothingToStrike()
+        {
+            GameCore gameCore = Engine.NewHeroOnMap("FIGHTER");
+            Player hero = gameCore.player;
+            hero.MaxHP = 1000000;
+            hero.HP = hero.MaxHP;
+            Enemy enemy = GameContent.dEnemiesMetadata[7].Factory();
+            enemy.MaxHP = 1000000;
+            enemy.HP = enemy.MaxHP;
+            enemy.Attack = 5;
+            gameCore.enemies.Clear();
+            gameCore.enemies.Add(enemy);
+            int hits = 0;
+            gameCore.ScoreLabel += e => hits += e.type == eScoreType.Damage ? 1 : 0;
+            Func<int, int> hitsThrough = defense =>
+            {
+                hero.Defense = defense;
+                hits = 0;
+                hero.board.Surroundings.Clear();
+                hero.board.Surroundings.Add(Tuple.Create(BoardElementType.Enemy, 0));
+                for (int i = 0; i < 200; i++)
+                    Combat.Attack();
+                return hits;
+            };
+            Assert.True(hitsThrough(0) > hitsThrough(30));
+
+            List<int> rolls = Enumerable.Range(0, 300).Select(i => Dice.ResolveDice(new EnemyMetadata { Level = 9 }.Factory().Damage)).ToList();
+            Assert.InRange(rolls.Max(), 11, 20);
+
+            Boss boss = GameContent.bossesMetadata[0].Factory(gameCore);
+            boss.HP = 1;
+            hero.Attack = 100;
+            gameCore.bosses.Add(boss);
+            hero.board.Surroundings.Clear();
+            hero.board.Surroundings.Add(Tuple.Create(BoardElementType.Boss, gameCore.bosses.IndexOf(boss)));
+            Combat.Attack();
+            Assert.DoesNotContain(boss, gameCore.bosses);
+            Combat.Attack();
+            Assert.Equal(new[] { enemy }, gameCore.enemies);
+        }
+
+        [Fact]
+        public void LoreCutsAWordLongerThanARow()
+        {
+            LorePage page = new LorePage();
+            page.paragraphs.Add("A " + new string('W', 25) + " END");
+            page.SetPanelPages(10);
+
+            List<string> rows = page.outputPages.SelectMany(rowsOfPage => rowsOfPage).ToList();
+            Assert.All(rows, row => Assert.InRange(row.Length, 1, 10));
+            Assert.Equal(page.paragraphs[0], string.Concat(rows));
+        }
+
+        [Fact]
+        public void SaveFileBringsTheHeroBackAtItsLevelWithItsItemsAndWornEquipment()
+        {
+            GameCore played = Engine.NewHero("SAVED");
+            Player hero = played.player;
+            hero.XP = 1000000;
+            hero.inventory.Add(ItemFactory.GenerateWeapon(27, new Pair<int, int>()));
+            hero.inventory.Add(ItemFactory.GenerateArmor(39, new Pair<int, int>()));
+            hero.inventory.Add(ItemFactory.GeneratePotion((int)eItem.GreenLifePotion, new Pair<int, int>()));
+            hero.CheckEquip();
+            string file = "GameTests-" + Guid.NewGuid().ToString("N") + ".xml";
+            new SaveGame(played).SavePlayerFile(file);
+
+            GameCore loaded = Engine.NewGameCore();
+            SaveGame save = new SaveGame().LoadPlayerFile(file);
+            File.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, file));
+            save.SetupLoadPlayer(loaded);
+
+            Player back = loaded.player;
+            Assert.Equal(GameContent.classes[hero.ClassID].levels.Max(l => l.LevelMetadataID), back.Level);
+            Assert.Equal(hero.inventory.Select(i => (i.ID, i.Uid)), back.inventory.Select(i => (i.ID, i.Uid)));
+            Assert.Equal(hero.equip.allEquip.Select(i => i?.Uid), back.equip.allEquip.Select(i => i?.Uid));
+            Assert.All(back.equip.allEquip.Where(i => i != null), i => Assert.Contains(i, back.inventory));
         }
 
         [Fact]

@@ -232,6 +232,7 @@ namespace GameTests
                     if (core.screenplay.gameStatus == GameScreenplayStatus.MapAction)
                     {
                         core.player.board.SetWorldAndMapPosition(new Pair<int, int>(9, 14));
+                        core.drops.Add(ItemFactory.GenerateGold(false, 14, 20, new Pair<int, int>(13, 13)));
                         played = core;
                         game.Exit();
                     }
@@ -247,10 +248,12 @@ namespace GameTests
             Assert.Equal(("KEPT", 1, 9, 14), (gameCore.player.Name, gameCore.player.board.Map,
                 gameCore.player.board.worldMapPosition.X, gameCore.player.board.worldMapPosition.Y));
             Assert.Equal((played.player.ID, played.player.Gold, played.player.HP), (gameCore.player.ID, gameCore.player.Gold, gameCore.player.HP));
-            // The map comes back as it was left: its enemies, openables and the NPCs where their quests put them.
+            // The map comes back as it was left: its enemies, openables, the gold lying on it and the NPCs where their quests put them.
             Assert.Equal(played.enemies.Select(e => (e.Name, e.HP, e.board.worldMapPosition.X, e.board.worldMapPosition.Y)),
                 gameCore.enemies.Select(e => (e.Name, e.HP, e.board.worldMapPosition.X, e.board.worldMapPosition.Y)));
             Assert.Equal(played.openables.Count, gameCore.openables.Count);
+            Assert.Equal(played.drops.Select(d => (d.ID, d.Value, d.board.worldMapPosition.X, d.board.worldMapPosition.Y)),
+                gameCore.drops.Select(d => (d.ID, d.Value, d.board.worldMapPosition.X, d.board.worldMapPosition.Y)));
             Assert.Equal(played.nPCs.Select(n => (n.board.Map, n.board.worldMapPosition.X, n.board.worldMapPosition.Y)),
                 gameCore.nPCs.Select(n => (n.board.Map, n.board.worldMapPosition.X, n.board.worldMapPosition.Y)));
         }
@@ -537,8 +540,12 @@ namespace GameTests
             Assert.Null(gameCore.db.CarregaPlayerBackup());
 
             gameCore.screenplay.gameStatus = GameScreenplayStatus.MapAction;
+            gameCore.drops.Add(ItemFactory.GeneratePotion((int)eItem.GreenLifePotion, new Pair<int, int>(2, 6)));
             backupGame.Invoke(dungeon, null);
             Assert.Equal(gameCore.player.ID, gameCore.db.CarregaPlayerBackup().ID);
+            // A potion is usable and not worn.
+            ItemBackupData potion = gameCore.db.CarregaItemBackup().Single(i => i.ItemID == (int)eItem.GreenLifePotion);
+            Assert.Equal((true, false), (potion.TypeIsUsable, potion.TypeIsEquip));
         }
 
         /// <summary>

@@ -131,6 +131,7 @@ namespace GameTests
             RenderTarget2D target = new RenderTarget2D(device, 96, 64);
             SpriteBatch spriteBatch = new SpriteBatch(device);
             Teletype teletype = new Teletype(dungeon, spriteBatch);
+            Teletype custom = new Teletype(dungeon, spriteBatch, TextureHelper.GeraTextura("Content/Interface/alphabet.png"));
 
             device.SetRenderTarget(target);
             device.Clear(Color.Black);
@@ -138,6 +139,8 @@ namespace GameTests
             // Grid cells are 16 pixels; letters step 14 pixels, times the size.
             teletype.DrawStringGrid("AB", new Vector2(1, 1), 1);
             teletype.DrawStringGrid("A", new Vector2(3, 2), 2);
+            // A teletype on its own letters draws them on a transparent ground too.
+            custom.DrawStringGrid("A", new Vector2(0, 3), 1, eMSXColor.white, true);
             spriteBatch.End();
             device.SetRenderTarget(null);
 
@@ -149,6 +152,7 @@ namespace GameTests
             Assert.False(lit(44, 20) || lit(15, 20) || lit(20, 15));
             Assert.True(lit(48, 32) && lit(75, 63));
             Assert.False(lit(76, 40) || lit(47, 40));
+            Assert.True(lit(0, 48) && lit(13, 63));
         }
 
         [Fact]

@@ -19,12 +19,7 @@ Public Class frmEnemy
 	''' Loaded once for all instances. Extended previews copy from this bitmap, not from picComplex.
 	''' </summary>
 	Shared Sub New()
-		Dim s As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream("DungeonMaster.EnemyList.bmp")
-		' A copy, since a bitmap read from a stream needs that stream for its whole life.
-		Using source As New Bitmap(s)
-			bEnemySrc = New Bitmap(source)
-		End Using
-		s.Close()
+		bEnemySrc = frmMain.GetResourceImage("EnemyList")
 	End Sub
 
 	Public Property AltEnemyFlag() As Boolean

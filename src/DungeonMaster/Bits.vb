@@ -6,16 +6,16 @@ Public Class Bits
     ''' Bit masks indexed by bit number. Bit arguments must be 0 to 7 with startBit not above
     ''' endBit.
     ''' </summary>
-    Public Shared a() As Byte = {1, 2, 4, 8, 16, 32, 64, 128}
+    Public Shared Masks() As Byte = {1, 2, 4, 8, 16, 32, 64, 128}
     ''' <summary>
     ''' GetBits(2, 4, 180) keeps 4 and 16, giving 20, then divides by 4 to return 5.
     ''' </summary>
     Public Shared Function GetBits(ByVal startBit As Integer, ByVal endBit As Integer, ByVal value As Byte) As Byte
         Dim returnValue As Integer
-        Dim divider As Integer = a(startBit)
+        Dim divider As Integer = Masks(startBit)
         returnValue = 0
         For i As Integer = startBit To endBit
-            returnValue = returnValue Or (value And a(i))
+            returnValue = returnValue Or (value And Masks(i))
         Next
         Return returnValue \ divider
     End Function
@@ -24,11 +24,11 @@ Public Class Bits
     ''' range are dropped.
     ''' </summary>
     Public Shared Function SetBits(ByVal startBit As Integer, ByVal endBit As Integer, ByVal oldValue As Byte, ByVal newBits As Integer) As Byte
-        newBits = newBits * a(startBit)
+        newBits = newBits * Masks(startBit)
         Dim returnValue As Integer
         returnValue = oldValue
         For i As Integer = startBit To endBit
-            If newBits And a(i) Then returnValue = returnValue Or a(i) Else returnValue = returnValue And Not a(i)
+            If newBits And Masks(i) Then returnValue = returnValue Or Masks(i) Else returnValue = returnValue And Not Masks(i)
         Next
         Return returnValue
     End Function

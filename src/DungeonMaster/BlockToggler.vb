@@ -8,7 +8,7 @@ Public Class BlockToggler
             Return _Movable
         End Get
         Set(ByVal Value As Boolean)
-            Dim ch As Boolean = (Value <> _Movable)
+            Dim changed As Boolean = (Value <> _Movable)
             _Movable = Value
             If Value Then
                 ' The image is reassigned even when the value is unchanged. No image shows until
@@ -17,7 +17,7 @@ Public Class BlockToggler
             Else
                 MyBase.Image = My.Resources.BlockFixed
             End If
-            If ch Then RaiseEvent MovableChanged(Me, Nothing)
+            If changed Then RaiseEvent MovableChanged(Me, Nothing)
         End Set
     End Property
 

@@ -87,35 +87,35 @@ Namespace DungeonMaster
 
             ' Even map indexes cover levels 1 to 6 and odd ones cover levels 7 to 9. Map indexes 2
             ' and 3 read quest 2, the others quest 1.
-            Dim eq1 As Byte = 1
-            Dim in1 As Byte = 6
-            Dim in2 As Integer = 1
+            Dim firstLevel As Byte = 1
+            Dim lastLevel As Byte = 6
+            Dim quest As Integer = 1
 
             If _underworldMapIndex = 2 OrElse _underworldMapIndex = 3 Then
-                in2 = 2
+                quest = 2
             End If
 
             If _underworldMapIndex Mod 2 = 1 Then
-                eq1 = 7
-                in1 = 9
+                firstLevel = 7
+                lastLevel = 9
             End If
 
             ' 128 is all 16 * 8 cells, so rooms left from the previous map are cleared.
             Array.Clear(mapData, 0, 128)
 
-            For liv As Byte = eq1 To in1
+            For level As Byte = firstLevel To lastLevel
 
-                ' liv counts from 1 while Level takes a 0-based index.
-                Dim lev = _Rom.Level(liv - 1, in2)
+                ' level counts from 1 while Level takes a 0-based index.
+                Dim lev = _Rom.Level(level - 1, quest)
                 Dim levelData = lev.ExtractLevelMap
 
                 ' Shifts a level's 8 columns across the 16-column grid. With MapOffset -3, level
                 ' column 2 lands on grid column 5.
                 Dim offset = -lev.MapOffset
 
-                Dim displayLevel = liv
+                Dim displayLevel = level
 
-                If liv = CurrentLevelIndex Then
+                If level = CurrentLevelIndex Then
                     displayLevel = mapValues.currentLevel
                 End If
 

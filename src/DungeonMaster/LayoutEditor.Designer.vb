@@ -11,7 +11,7 @@ Partial Class LayoutEditor
         End If
         If disposing Then
             gRenderedLayout.Dispose()
-            __gComboPaletteImage.Dispose()
+            gComboPaletteImage.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub

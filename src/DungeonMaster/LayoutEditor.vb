@@ -14,11 +14,11 @@ Public Class LayoutEditor
         renderedLayout = New Bitmap(192, 14 * 8, Imaging.PixelFormat.Format24bppRgb)
         gRenderedLayout = Graphics.FromImage(renderedLayout)
 
-        __comboPaletteImage = New Bitmap(512, 14 * 8, Imaging.PixelFormat.Format24bppRgb)
-        __gComboPaletteImage = Graphics.FromImage(__comboPaletteImage)
+        comboPaletteImage = New Bitmap(512, 14 * 8, Imaging.PixelFormat.Format24bppRgb)
+        gComboPaletteImage = Graphics.FromImage(comboPaletteImage)
 
         Me.LayoutDisplay.Image = Me.renderedLayout
-        Me.comboPalette.Image = Me.__comboPaletteImage
+        Me.comboPalette.Image = Me.comboPaletteImage
 
         AddHandler LayoutDisplay.MouseDown, AddressOf LayoutDisplay_MouseDown
     End Sub
@@ -46,13 +46,13 @@ Public Class LayoutEditor
         Dim combo() As Byte
 
 
-        For l As Integer = 0 To 11
-            combo = _rom.Combo(layout(l))
-            destination.X = l * 16
-            For c As Integer = 0 To 6
-                destination.Y = c * 16
+        For column As Integer = 0 To 11
+            combo = _rom.Combo(layout(column))
+            destination.X = column * 16
+            For row As Integer = 0 To 6
+                destination.Y = row * 16
                 ' Each combo byte is a tile index. Tile 5 is read from X = 80.
-                source.X = combo(c) * 16
+                source.X = combo(row) * 16
                 gRenderedLayout.DrawImage(_tileSourceImage, _
                     destination, source, GraphicsUnit.Pixel)
             Next
@@ -61,9 +61,9 @@ Public Class LayoutEditor
         Me.LayoutDisplay.Invalidate()
     End Sub
 
-    Private __comboPaletteImage As Bitmap
-    Private __gComboPaletteImage As Graphics
-    Private __firstCombo As Integer = 0
+    Private comboPaletteImage As Bitmap
+    Private gComboPaletteImage As Graphics
+    Private firstCombo As Integer = 0
 
     Private Sub DrawCombos()
         If _rom Is Nothing Then Exit Sub
@@ -73,12 +73,12 @@ Public Class LayoutEditor
         Dim combo() As Byte
 
         For cmb As Integer = 0 To 31
-            combo = _rom.Combo(__firstCombo + cmb)
+            combo = _rom.Combo(firstCombo + cmb)
             destination.X = cmb * 16
-            For c As Integer = 0 To 6
-                destination.Y = c * 16
-                source.X = combo(c) * 16
-                __gComboPaletteImage.DrawImage(_tileSourceImage, _
+            For row As Integer = 0 To 6
+                destination.Y = row * 16
+                source.X = combo(row) * 16
+                gComboPaletteImage.DrawImage(_tileSourceImage, _
                     destination, source, GraphicsUnit.Pixel)
 
             Next
@@ -121,16 +121,16 @@ Public Class LayoutEditor
     End Property
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        __firstCombo += 32
+        firstCombo += 32
         ' Pages step by 32 and stop at 0 and 48: the image's five combo tables of 16 hold combos
         ' 0 to 79, so the last page ends at combo 79.
-        If __firstCombo > 5 * 16 - 32 Then __firstCombo = 5 * 16 - 32
+        If firstCombo > 5 * 16 - 32 Then firstCombo = 5 * 16 - 32
         Me.DrawCombos()
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        __firstCombo -= 32
-        If __firstCombo < 0 Then __firstCombo = 0
+        firstCombo -= 32
+        If firstCombo < 0 Then firstCombo = 0
         Me.DrawCombos()
     End Sub
 
@@ -145,7 +145,7 @@ Public Class LayoutEditor
     Private Sub comboPalette_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles comboPalette.MouseDown
         ' Integer division gives the clicked column. X = 40 on the page starting at 64 selects
         ' combo 66.
-        _selectedCombo = (e.X \ 16) + __firstCombo
+        _selectedCombo = (e.X \ 16) + firstCombo
     End Sub
 
 End Class

@@ -85,11 +85,11 @@ Public Class MapDisplay
 
     Public Sub ToggleVertical()
         MapItem.ToggleVertical()
-        Dim bmp As Bitmap, g1 As Image, gr2 As Graphics
+        Dim bmp As Bitmap, oldImage As Image, oldGraphics As Graphics
         ' The old image and Graphics are disposed only after the new bitmap is assigned. The
         ' PictureBox never shows a disposed image.
-        g1 = Display.Image
-        gr2 = gDisplay
+        oldImage = Display.Image
+        oldGraphics = gDisplay
         If MapItem.Vertical Then
             Me.Display.Size = New Size(MapDisplay.SnapWidth, MapItem.Length * MapDisplay.SnapHeight - 2)
             bmp = New Bitmap(MapDisplay.SnapWidth, 128)
@@ -114,8 +114,8 @@ Public Class MapDisplay
         ResizeToFitData()
         SetPosition()
         Form.OnPositionChanged()
-        gr2.Dispose()
-        g1.Dispose()
+        oldGraphics.Dispose()
+        oldImage.Dispose()
         ReDraw()
     End Sub
     Public Sub ToggleCompressed()

@@ -247,7 +247,7 @@ Public Class Rom
             ItemLocation = 0
             LayoutIndex = 0
             OptionsValue = 0
-            Item = GameItem.__MagicSword
+            Item = GameItem.Magic_Sword
             Sound = Rom.SoundEffect.None
         End Sub
         ''' <summary>
@@ -630,7 +630,7 @@ Public Class Rom
             p.Value = 0
             p = Me.Enterance2
             p.Value = 1
-            Me.Item = GameItem.__MagicSword
+            Me.Item = GameItem.Magic_Sword
             Me.IsItemRoom = False
             OptionsValue = 0
             ItemLocation = 0
@@ -742,7 +742,7 @@ Public Class Rom
         Bombs = 0
         Sword = 1
         White_Sword = 2
-        __MagicSword = 3
+        Magic_Sword = 3
         Bait = 4
         Recorder = 5
         Blue_Candle = 6
@@ -914,16 +914,16 @@ Public Class Rom
         Set(ByVal Value As Integer)
         End Set
     End Property
-    Private b As Boolean
+    Private disposed As Boolean
     Public Sub Dispose() Implements IDisposable.Dispose
-        If b Then
+        If disposed Then
             Exit Sub
         End If
         For i As Integer = 0 To 63
             DiscardMipmap(i)
         Next
         GC.SuppressFinalize(Me)
-        b = True
+        disposed = True
     End Sub
     Public Shared HexChars As Char() = {"0", "1", "2", "3", "4", "5", "6", "7", "8", "9", "A", "B", "C", "D", "E", "F"}
     Public Shared Function ToHex(ByVal Val As Byte) As String

@@ -96,12 +96,12 @@ Partial Public Class frmMain
 
         lblHex.Text = CurrentScreen.ScreenDataString
 
-        Dim t As Point
-        ' When no pushable block exists, t keeps its default value and the block is hidden, so its
-        ' location does not matter.
-        MovableBlock.Visible = CurrentScreen.Layout.TryGetPushableBlockLocation(t)
+        Dim blockTile As Point
+        ' When no pushable block exists, blockTile keeps its default value and the block is hidden,
+        ' so its location does not matter.
+        MovableBlock.Visible = CurrentScreen.Layout.TryGetPushableBlockLocation(blockTile)
         ' Tile coordinates are 16 px each, shifted back by 8 px. Tile (3, 2) lands at (40, 24).
-        MovableBlock.Location = New Point(t.X * 16 - 8, t.Y * 16 - 8)
+        MovableBlock.Location = New Point(blockTile.X * 16 - 8, blockTile.Y * 16 - 8)
         MovableBlock.Movable = CurrentScreen.BlockCanMove
 
         UpdateScreenEditor()
@@ -162,19 +162,19 @@ Partial Public Class frmMain
         For i As Integer = 0 To 9
             Dim st As PointB = CurrentLevel(i)
             If st.Value < 128 Then 'Ignore dead ends and doors
-                Dim _s As Rom.StairDescriptor = CurrentRom.Screen(currentUnderworldMap, st.Value).ToStairDescriptor
+                Dim stairData As Rom.StairDescriptor = CurrentRom.Screen(currentUnderworldMap, st.Value).ToStairDescriptor
 
                 'Check to see if this stair descriptor has the same screen coord as one of our enterance/exit points.
                 'If it doesn't, ignore it
-                If _s.IsItemRoom Then
+                If stairData.IsItemRoom Then
                     ' Item rooms match only on their first entrance. Passages match on either end.
-                    If _s.Enterance1.Value = CurrentScreenIndex Then
-                        result = _s
+                    If stairData.Enterance1.Value = CurrentScreenIndex Then
+                        result = stairData
                         Return True
                     End If
                 Else
-                    If _s.Enterance1.Value = CurrentScreenIndex OrElse _s.Enterance2.Value = CurrentScreenIndex Then
-                        result = _s
+                    If stairData.Enterance1.Value = CurrentScreenIndex OrElse stairData.Enterance2.Value = CurrentScreenIndex Then
+                        result = stairData
                         Return True
                     End If
                 End If
@@ -195,7 +195,7 @@ Partial Public Class frmMain
 
         ' The item is hidden when its condition is Never, or when it is the magic sword with
         ' condition Always.
-        If CurrentScreen.Options.HasItem = Rom.Scrn.ScreenOptions.Condition.Never OrElse (CurrentScreen.Item = Rom.GameItem.__MagicSword And CurrentScreen.Options.HasItem = Rom.Scrn.ScreenOptions.Condition.Always) Then
+        If CurrentScreen.Options.HasItem = Rom.Scrn.ScreenOptions.Condition.Never OrElse (CurrentScreen.Item = Rom.GameItem.Magic_Sword And CurrentScreen.Options.HasItem = Rom.Scrn.ScreenOptions.Condition.Always) Then
             picItemSpot.Visible = False
             btnPlaceItem.Visible = CurrentScreen.OptionsValue <> 3 'Show the "Place item" link unless the screen is marked as "Never eat reset"
         Else
@@ -239,16 +239,14 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub UpdateItemPicturebox()
-        ' DrawImage takes the destination rectangle first, so srcLoc is where the icon lands and
-        ' destLoc is the cell read from bItems. The sheet has 8 items per row in 20 px cells, so
-        ' item 11 reads from (60, 20).
-        Dim srcLoc As New Rectangle(2, 1, 20, 20)
-        Dim destLoc As New Rectangle(0, 0, 20, 20)
+        ' The sheet has 8 items per row in 20 px cells, so item 11 reads from (60, 20).
+        Dim destLoc As New Rectangle(2, 1, 20, 20)
+        Dim srcLoc As New Rectangle(0, 0, 20, 20)
 
-        destLoc.X = (CurrentScreen.Item Mod 8) * 20
-        destLoc.Y = (CurrentScreen.Item \ 8) * 20
+        srcLoc.X = (CurrentScreen.Item Mod 8) * 20
+        srcLoc.Y = (CurrentScreen.Item \ 8) * 20
 
-        gRoomItem.DrawImage(bItems, srcLoc, destLoc, GraphicsUnit.Pixel)
+        gRoomItem.DrawImage(bItems, destLoc, srcLoc, GraphicsUnit.Pixel)
         picItem.Invalidate()
     End Sub
 
@@ -325,7 +323,7 @@ Partial Public Class frmMain
         OffsetDragger.Value = New Point(-CurrentLevel.MapOffset, 0)
         SsOffsetDragger.Value = New Point(-CurrentLevel.MapOffset + CurrentLevel.SubscreenMapOffset, 0)
 
-        Dim ovw As Byte(,) = CurrentLevel.ExtractLevelMap()
+        Dim levelMap As Byte(,) = CurrentLevel.ExtractLevelMap()
         Dim r As New Rectangle(0, 0, 8, 8)
         Dim dest As New Rectangle(0, 0, 8, 8)
         For x As Integer = 0 To 7
@@ -335,8 +333,8 @@ Partial Public Class frmMain
 
                 ' The map tile sheet has 16 tiles per row at 8 px each. Tile value 35 reads from
                 ' (24, 16).
-                r.X = (ovw(x, y) Mod 16) * 8
-                r.Y = (ovw(x, y) \ 16) * 8
+                r.X = (levelMap(x, y) Mod 16) * 8
+                r.Y = (levelMap(x, y) \ 16) * 8
 
                 gLevelMap.DrawImage(bMapTiles, dest, r, GraphicsUnit.Pixel)
             Next
@@ -408,16 +406,16 @@ Partial Public Class frmMain
         Dim br As Brush = New SolidBrush(Color.FromArgb(&HFC, &H98, &H9C))
 
         For x As Integer = 0 To 15
-            Dim _br As Brush
+            Dim cellBrush As Brush
             For y As Integer = 0 To 7
-                _br = br
+                cellBrush = br
                 If CurrentLevel.SubScreenMapByte(x) And (128 >> y) Then
-                    _br = Brushes.Brown
+                    cellBrush = Brushes.Brown
                 End If
-                gSubMap.FillRectangle(_br, x * 8, y * 8, 7, 7)
+                gSubMap.FillRectangle(cellBrush, x * 8, y * 8, 7, 7)
             Next
         Next
-        ' The same rule applies here: _br may be the stock Brushes.Brown, so only the locally
+        ' The same rule applies here: cellBrush may be the stock Brushes.Brown, so only the locally
         ' created brush is disposed.
         br.Dispose()
 

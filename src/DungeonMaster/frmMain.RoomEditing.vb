@@ -11,7 +11,7 @@ Partial Public Class frmMain
     Private WithEvents OffsetDragger As Dragger
     Private WithEvents SsOffsetDragger As Dragger
 
-#Region "Region Fields"
+#Region "Fields"
 
     ''' <summary>
     ''' CurrentScreenIndex = row * 16 + column, from 0 to 127. Example: 37 is column 5, row 2.
@@ -250,19 +250,19 @@ Partial Public Class frmMain
         ' The palette selects a 16-pixel row of the tile sheet, and each combo byte selects the
         ' tile column. Example: palette 2, byte 5 reads from (80,32).
         Dim sourceCombo As Rectangle = New Rectangle(0, palette * 16, 16, 16)
-        Dim okRectangle As Rectangle = sourceCombo
+        Dim destCombo As Rectangle = sourceCombo
 
         For i As Integer = 0 To 11
             ' Each of the 12 layout columns yields 7 tile bytes, filling the 192x112 bCombos
             ' bitmap.
             Dim b() As Byte = CurrentRom.Combo(Layout(i))
-            okRectangle.X = i * 16
+            destCombo.X = i * 16
             For j As Integer = 0 To 6
-                okRectangle.Y = j * 16
+                destCombo.Y = j * 16
                 sourceCombo.X = b(j) * 16
 
                 'Direct orange combos
-                gCombos.DrawImage(currentLevelGraphics.Tiles, okRectangle, sourceCombo, GraphicsUnit.Pixel)
+                gCombos.DrawImage(currentLevelGraphics.Tiles, destCombo, sourceCombo, GraphicsUnit.Pixel)
             Next
         Next
 
@@ -609,17 +609,17 @@ Partial Public Class frmMain
     Public Sub ShowItemPositions()
 
         ' Each of the four item tiles is shown by its own dragger, with index 0 going to ItemPos1.
-        Dim palette0 As PointB = CurrentLevel.ItemTile(0)
-        ItemPos1Dragger.DragPosition = New Point(palette0.ScreenTileX, palette0.ScreenTileY)
+        Dim itemTile0 As PointB = CurrentLevel.ItemTile(0)
+        ItemPos1Dragger.DragPosition = New Point(itemTile0.ScreenTileX, itemTile0.ScreenTileY)
 
-        Dim palette1 As PointB = CurrentLevel.ItemTile(1)
-        ItemPos2Dragger.DragPosition = New Point(palette1.ScreenTileX, palette1.ScreenTileY)
+        Dim itemTile1 As PointB = CurrentLevel.ItemTile(1)
+        ItemPos2Dragger.DragPosition = New Point(itemTile1.ScreenTileX, itemTile1.ScreenTileY)
 
-        Dim palette2 As PointB = CurrentLevel.ItemTile(2)
-        ItemPos3Dragger.DragPosition = New Point(palette2.ScreenTileX, palette2.ScreenTileY)
+        Dim itemTile2 As PointB = CurrentLevel.ItemTile(2)
+        ItemPos3Dragger.DragPosition = New Point(itemTile2.ScreenTileX, itemTile2.ScreenTileY)
 
-        Dim palette3 As PointB = CurrentLevel.ItemTile(3)
-        ItemPos4Dragger.DragPosition = New Point(palette3.ScreenTileX, palette3.ScreenTileY)
+        Dim itemTile3 As PointB = CurrentLevel.ItemTile(3)
+        ItemPos4Dragger.DragPosition = New Point(itemTile3.ScreenTileX, itemTile3.ScreenTileY)
 
     End Sub
 

@@ -27,7 +27,7 @@ Public Class HelpForm
         ShowHelp("Getting Started")
     End Sub
 
-    Private Sub ToolStripButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditingNotes.Click
+    Private Sub btnEditingNotes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditingNotes.Click
         ShowHelp("Editing Notes")
     End Sub
 

@@ -74,7 +74,7 @@ Partial Public Class frmMain
         Me.btnSave = New System.Windows.Forms.ToolStripButton
         Me.btnSaveAndPlay = New System.Windows.Forms.ToolStripButton
         Me.toolStripSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.PrintToolStripButton = New System.Windows.Forms.ToolStripButton
+        Me.btnClear = New System.Windows.Forms.ToolStripButton
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator
         Me.ToolStripDropDownButton1 = New System.Windows.Forms.ToolStripDropDownButton
         Me.btnQ1L1 = New System.Windows.Forms.ToolStripMenuItem
@@ -214,7 +214,7 @@ Partial Public Class frmMain
         'ToolStrip1
         '
         Me.ToolStrip1.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
-        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btnOpen, Me.btnSave, Me.btnSaveAndPlay, Me.toolStripSeparator, Me.PrintToolStripButton, Me.ToolStripSeparator1, Me.ToolStripDropDownButton1, Me.ToolStripDropDownButton2, Me.ToolStripSeparator2, Me.ToolStripButton1, Me.btnEditLayout, Me.btnViewMap, Me.ToolStripSeparator3, Me.BtnToggleExpand, Me.ToolStripSeparator4, Me.btnHelp, Me.ToolStripButton2, Me.WarningButton})
+        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btnOpen, Me.btnSave, Me.btnSaveAndPlay, Me.toolStripSeparator, Me.btnClear, Me.ToolStripSeparator1, Me.ToolStripDropDownButton1, Me.ToolStripDropDownButton2, Me.ToolStripSeparator2, Me.ToolStripButton1, Me.btnEditLayout, Me.btnViewMap, Me.ToolStripSeparator3, Me.BtnToggleExpand, Me.ToolStripSeparator4, Me.btnHelp, Me.ToolStripButton2, Me.WarningButton})
         Me.ToolStrip1.Location = New System.Drawing.Point(0, 0)
         Me.ToolStrip1.Name = "ToolStrip1"
         Me.ToolStrip1.Size = New System.Drawing.Size(976, 25)
@@ -248,13 +248,13 @@ Partial Public Class frmMain
         '
         Me.toolStripSeparator.Name = "toolStripSeparator"
         '
-        'PrintToolStripButton
+        'btnClear
         '
-        Me.PrintToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.PrintToolStripButton.Enabled = False
-        Me.PrintToolStripButton.Name = "PrintToolStripButton"
-        Me.PrintToolStripButton.Text = "Clear"
-        Me.PrintToolStripButton.ToolTipText = "Clear the selected screen (Delete)"
+        Me.btnClear.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.btnClear.Enabled = False
+        Me.btnClear.Name = "btnClear"
+        Me.btnClear.Text = "Clear"
+        Me.btnClear.ToolTipText = "Clear the selected screen (Delete)"
         '
         'ToolStripSeparator1
         '

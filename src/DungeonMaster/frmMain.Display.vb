@@ -422,7 +422,7 @@ Partial Public Class frmMain
         picSubMap.Invalidate()
     End Sub
 
-    Private Sub lblEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picMap.Click
+    Private Sub picMap_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picMap.Click
         Dim f As New frmMap
         f.Map = CurrentLevel.GetLevelMap
         f.ShowDialog()
@@ -452,7 +452,7 @@ Partial Public Class frmMain
         CurrentLevel.SubscreenMapOffset = CurrentLevel.MapOffset + SsOffsetDragger.Value.X
     End Sub
 
-    Private Sub picCombos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlCombos.Click
+    Private Sub pnlCombos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlCombos.Click
     End Sub
 
     Private Sub EditStairData(ByVal data As Rom.StairDescriptor)
@@ -486,7 +486,7 @@ Partial Public Class frmMain
         UpdateItemDisplay()
     End Sub
 
-    Private Sub BtnClearScreen(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrintToolStripButton.Click
+    Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
         ClearCurrentScreen()
     End Sub
 
@@ -496,7 +496,7 @@ Partial Public Class frmMain
         DrawCurrentMapRoom()
     End Sub
 
-    Private Sub mnuFileOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
+    Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
         OpenRom(True)
     End Sub
 

@@ -452,12 +452,12 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub tglborderColor_ValueChanged(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles tglborderColorOld.ValueChanged
+    Private Sub tglborderColorOld_ValueChanged(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles tglborderColorOld.ValueChanged
         CurrentScreen.BorderPalette = tglborderColorOld.State
         UpdatePaletteTogglers()
     End Sub
 
-    Private Sub tglCenterColor_ValueChanged(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles tglBorderPalette.ValueChanged
+    Private Sub tglBorderPalette_ValueChanged(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles tglBorderPalette.ValueChanged
         CurrentScreen.BorderPalette = tglBorderPalette.State
     End Sub
 

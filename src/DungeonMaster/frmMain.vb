@@ -47,7 +47,7 @@ Namespace DungeonMaster
      Friend WithEvents btnSave As System.Windows.Forms.ToolStripButton
      Friend WithEvents btnSaveAndPlay As System.Windows.Forms.ToolStripButton
      Friend WithEvents toolStripSeparator As System.Windows.Forms.ToolStripSeparator
-     Friend WithEvents PrintToolStripButton As System.Windows.Forms.ToolStripButton
+     Friend WithEvents btnClear As System.Windows.Forms.ToolStripButton
      Friend WithEvents ToolStripDropDownButton1 As System.Windows.Forms.ToolStripDropDownButton
      Friend WithEvents ToolStripDropDownButton2 As System.Windows.Forms.ToolStripDropDownButton
      Friend WithEvents btnQ1L1 As System.Windows.Forms.ToolStripMenuItem

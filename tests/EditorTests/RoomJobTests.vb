@@ -128,7 +128,7 @@ Public Class RoomJobTests
                       Assert.False(main.MovableBlock.Movable)
 
                       Click(main.CompositeMap, MouseButtons.Left, 7 * 8 + 3, 5 * 8 + 3)
-                      main.PrintToolStripButton.PerformClick()
+                      main.btnClear.PerformClick()
                       main.btnSave.PerformClick()
                   End Sub)
 

@@ -166,23 +166,9 @@ Namespace DungeonMaster
             ' per-room Invalidate that an update needs.
             gBackground.Clear(Color.Transparent)
 
-            Dim screenRect As Rectangle
-
             For x As Integer = 0 To 15
 
-                screenRect = New Rectangle(1 + x * 8, 1, 6, 6)
-
-                Dim screen As Rom.Scrn
-                Dim br As Brush
-
-
                 For y As Integer = 0 To 7
-
-                    screen = _Rom.Screen(_underworldMapIndex, x + y * 16)
-
-                    screenRect.Y = y * 8 + 1
-
-                    br = LevelBrushes(CInt(mapData(x, y)))
 
                     DrawMapRoom(x, y, False)
 
@@ -231,7 +217,7 @@ Namespace DungeonMaster
 
             Dim screenRect As New Rectangle(x * 8 + 1, y * 8 + 1, 6, 6)
 
-            br = LevelBrushes(CInt(mapData(x, y)))
+            br = LevelBrushes(mapData(x, y))
 
             ' The black fill erases the door marks of a previous drawing, which lie outside the 6
             ' by 6 square.
@@ -471,7 +457,7 @@ Namespace DungeonMaster
         ''' </summary>
         Public ReadOnly Property SelectedLevel() As Integer
             Get
-                Return CInt(mapData(_selection.X, _selection.Y))
+                Return mapData(_selection.X, _selection.Y)
             End Get
         End Property
 

@@ -187,9 +187,9 @@ Namespace DungeonMaster
                 XPos = XPos Mod 32
                 ' Length byte: the low 4 bits give the run length, &H40 repeats one data byte, and
                 ' &H80 runs down instead of across.
-                RunLength = _Data(Pointer + 2) And &HF
-                Compressed = (_Data(Pointer + 2) And &H40) = &H40
-                Vertical = (_Data(Pointer + 2) And &H80) = &H80
+                RunLength = _Data(Pointer + 2) And LevelMap.MapItem.LengthFilter
+                Compressed = (_Data(Pointer + 2) And LevelMap.MapItem.CompressedFlag) = LevelMap.MapItem.CompressedFlag
+                Vertical = (_Data(Pointer + 2) And LevelMap.MapItem.VerticalFlag) = LevelMap.MapItem.VerticalFlag
                 XTileMod = 1
                 YTileMod = 0
                 If Vertical Then
@@ -379,7 +379,6 @@ Namespace DungeonMaster
                     Next
                     Data(Offset) = &HFF
                 Next
-                Offset += 1
             End Sub
 
             <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1815:OverrideEqualsAndOperatorEqualsOnValueTypes")> _

@@ -110,8 +110,6 @@ Public Class Rom
     Public Function CheckForChanges() As Boolean
         Dim m As New MemoryStream
         SaveTo(m)
-        Dim m2(RawData.Length - 1) As Byte
-        Array.Copy(m.GetBuffer, m2, m2.Length)
         Dim newHash() As Byte = CalculateHash(m.GetBuffer)
         Dim i As Integer
         For i = 0 To newHash.Length - 1
@@ -876,7 +874,7 @@ Public Class Rom
         Offset -= 1
         While (Not Index = -1)
             Offset += 1
-            If (ComboData.Data(Offset) And &H80) Then
+            If (ComboData.Data(Offset) And ComboDataFilter.NewCombo) Then
                 Index -= 1
             End If
         End While
@@ -885,10 +883,10 @@ Public Class Rom
             Dim raw As Byte = ComboData.Data(Offset)
             ' Bits 4-6 give the run length minus one (1 to 8 cells), and bits 0-3 give the tile
             ' value. For example, &HC1 then &H12 decodes to 1,1,1,1,1,2,2.
-            Dim size As Integer = 1 + (raw And &H70) \ 16
+            Dim size As Integer = 1 + (raw And ComboDataFilter.Count) \ ComboDataFilter.Count_Mult
             ' A run longer than the remaining cells is cut off at 7.
             For i As Integer = 0 To System.Math.Min(size - 1, 6 - build)
-                Result(build + i) = raw And &HF
+                Result(build + i) = raw And ComboDataFilter.Tile
             Next
             Offset += 1
             build += size

@@ -199,7 +199,6 @@ Public Class StairForm
     End Sub
 
     Private Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click
-        Dim d As New Rom.Scrn(_data._Data, _data._Index, Nothing)
         _data.ClearData()
         ' Reassigning Data reloads every control from the cleared descriptor.
         Me.Data = _data

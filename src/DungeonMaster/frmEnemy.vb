@@ -129,7 +129,7 @@ Public Class frmEnemy
 		' The flag is set through the field so that no redraw runs with the old number.
 		Me._AltEnemyFlag = True
 		' Each extended enemy takes one 16-pixel row, so a click at y 40 picks enemy 2.
-		Me.EnemyNumber = CByte(e.Y \ 16)
+		Me.EnemyNumber = e.Y \ 16
 
 		Me.DrawEnemies()
 		Me.picEnemy.Invalidate()
@@ -139,7 +139,7 @@ Public Class frmEnemy
 		If e.X >= 0 And e.X < 8 * 16 And e.Y >= 0 And e.Y < 8 * 16 Then
 			Me._AltEnemyFlag = False
 			' The sheet is 8 cells wide: a click at (40, 20) gives 2 + 1 * 8 = 10.
-			Me._EnemyNumber = CByte(e.X \ 16 + (e.Y \ 16) * 8)
+			Me._EnemyNumber = e.X \ 16 + (e.Y \ 16) * 8
 
 			Me.DrawEnemies()
 			Me.picEnemy.Refresh()
@@ -180,7 +180,7 @@ Public Class frmEnemy
 
 	Private Sub trkEnemyCount_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles trkEnemyCount.Scroll
 		Me.SetEnemyCount(Me.trkEnemyCount.Value)
-		Me._EnemyCount = CByte(trkEnemyCount.Value)
+		Me._EnemyCount = trkEnemyCount.Value
 
 		Me.DrawEnemies()
 		Me.picEnemy.Refresh()

@@ -579,7 +579,7 @@ namespace DungeonMaster
         {
             List<string> l = new List<string>() { 
                 "Use Item", "Equipament", "Pick Up", "Drop" };
-            if (gameCore.player.board.Map != -2 && gameCore.player.board.Map != -3)
+            if (gameCore.player.board.Map != (int)MapsNome.Room && gameCore.player.board.Map != (int)MapsNome.Shop)
             {
                 l.Add("Save");
             }

@@ -170,7 +170,7 @@ namespace IxreNix
         public void SetRoom(int roomFormat, int previousMap)
         {
             // Negative ids mark boards that are generated, not loaded: -2 for rooms, -3 for shops.
-            CurrentMap = -2;
+            CurrentMap = (int)MapsNome.Room;
 
             tiles = new List<List<int>>();
             tiles = rg.GenerateRoom(roomFormat, Level);
@@ -185,10 +185,10 @@ namespace IxreNix
 
         public void SetShop(int previousMap)
         {
-            CurrentMap = -3;
+            CurrentMap = (int)MapsNome.Shop;
 
             tiles = new List<List<int>>();
-            tiles = rg.GenerateRoom(-3, 0);
+            tiles = rg.GenerateRoom((int)MapsNome.Shop, 0);
             mapWidth = tiles[0].Count;
             mapHeight = tiles.Count;
             transitions.Clear();

@@ -71,7 +71,7 @@ namespace IxreNix
 		/// </summary>
 		void	ResolveVizinhanca(BoardElementMobile bem)
 		{
-			if (bem.Map == -2)
+			if (bem.Map == (int)MapsNome.Room)
 			{
 				Pair<int, int>	pvain = boardManager.AdjustTargetToNeighbourhood(BoardElementType.Openable);
 				if (pvain.X != -1 && pvain.Y != -1)
@@ -190,8 +190,8 @@ namespace IxreNix
 			bem2.moveStatus = m;
 			bool	r = false;
 
-			if (bem2.Map == -2)
-				foreach (var	b in boardManager.colliders.Where(b => b.Map == bem2.Map && !b.isPlayer && bem2.Map == -2 && b.Type == BoardElementType.Openable && b.Type != BoardElementType.Enemy && b.Type != BoardElementType.Boss))
+			if (bem2.Map == (int)MapsNome.Room)
+				foreach (var	b in boardManager.colliders.Where(b => b.Map == bem2.Map && !b.isPlayer && bem2.Map == (int)MapsNome.Room && b.Type == BoardElementType.Openable && b.Type != BoardElementType.Enemy && b.Type != BoardElementType.Boss))
 					r |= (!bem2.SamePosition(b) && bem2.Square().Intersects(b.Square()) ? true : false);
 
 			return (r);

@@ -361,7 +361,7 @@ namespace IxreNix
 			//check amulet
 			if (player.AmuletIDCast != -1) {
 				//set maps info
-				if (player.board.Map != -2 && player.board.Map != -3) {
+				if (player.board.Map != (int)MapsNome.Room && player.board.Map != (int)MapsNome.Shop) {
 					player.board.PreviousMap = player.board.Map;
 				}
 
@@ -389,7 +389,7 @@ namespace IxreNix
 
 			// Maps -2 and -3 are the room and shop markers. Leaving either one restores the saved
 			// map state and position instead of spawning the hero at a map origin.
-			if ((player.board.PreviousMap != -2) && (player.board.PreviousMap != -3)) {
+			if ((player.board.PreviousMap != (int)MapsNome.Room) && (player.board.PreviousMap != (int)MapsNome.Shop)) {
 				SetLocationMap (load: false, amulet: false); //set map is from map
 			}	else {
 				SetLocationMapFromRoom ();	//get back from room/shop
@@ -465,7 +465,7 @@ namespace IxreNix
 			// and 40 % 16 = 8.
 			int roomId = Y % 16;
 
-			player.board.Map = -2; //special gate Y
+			player.board.Map = (int)MapsNome.Room; //special gate Y
 
 			boardManager.map.SetRoom (roomId, player.board.PreviousMap);
 
@@ -516,7 +516,7 @@ namespace IxreNix
 
 			//set room info
 			player.board.PreviousMap = player.board.Map;
-			player.board.Map = -3;//special gate Y
+			player.board.Map = (int)MapsNome.Shop;//special gate Y
 
 			this.SelectedShopItem = 0;
 
@@ -614,7 +614,7 @@ namespace IxreNix
 			int maxIi = boardManager.map.tiles [0].Count - 1;
 
 			int numEnemies;
-			if (player.board.Map != -2) {
+			if (player.board.Map != (int)MapsNome.Room) {
 				numEnemies = boardManager.map.numberOfEnemies;
 			} else {
 				numEnemies = Dice.d8 (); //room

@@ -417,7 +417,7 @@ namespace LandeLix
 
 		private void DrawShopElements(int ItemID)
 		{
-			if (gameCore.player.board.Map == -3)
+			if (gameCore.player.board.Map == (int)MapsNome.Shop)
 			{
 				ItemMetadata iMetadata = GameContent.dItemsMetadata[ItemID];
 				ItemType iType = GameContent.dItemTypes[iMetadata.ItemTypeID];

@@ -84,7 +84,7 @@ namespace IxreNix
             // gives 60 - 40 = 20.
             int XP = Math.Max(0, hostile.MaxHP * 10 - (p.Level - 1) * 20);
             // Owning item ID 9 doubles the award.
-            XP = p.items.Exists(l => l.ID == 9) ? XP * 2 : XP;
+            XP = p.items.Exists(l => l.ID == (int)eItem.BlueRing) ? XP * 2 : XP;
             p.XP += XP;
             if (XP > 0) gc.RaiseEventScoreLabel(eScoreType.XP, XP);
             if (isBoss)

@@ -11,9 +11,9 @@ namespace IxreNix
             // Item drops need d10 above this value: 10% normally, 20% with item ID 10.
             int minLevelToFindItem = 9;
 
-            bool lucky = player.items.Exists(l => l.ID == 9);
+            bool lucky = player.items.Exists(l => l.ID == (int)eItem.BlueRing);
 
-            bool merchant = player.items.Exists(l => l.ID == 10);
+            bool merchant = player.items.Exists(l => l.ID == (int)eItem.CyanRing);
 
             if (merchant){ 
                 minLevelToFindItem --;
@@ -25,7 +25,7 @@ namespace IxreNix
             }
 
             // Falls back to gold; item ID 9 is passed on as lucky.
-            return ItemFactory.GenerateGold(lucky, 14, level, p);
+            return ItemFactory.GenerateGold(lucky, (int)eItem.Gold, level, p);
         }
 
         Item GenerateItem(bool chance, int level, Pair<int, int> p)

@@ -1014,7 +1014,7 @@ namespace IxreNix
 
 			// Type 0 is gold: it goes straight to Gold and raises a score event instead of
 			// entering the inventory.
-			if (item.itemType.ItemTypeID == 0) {						
+			if (item.itemType.ItemTypeID == (int)eItemType.Gold) {						
 				player.Gold += item.Value;
 
 				drops.Remove (item);
@@ -1025,9 +1025,9 @@ namespace IxreNix
 			} else {
 				// A key that is already owned is never picked up twice. Keys (type 5) also
 				// ignore the 9-item limit.
-				if ((!player.keys.Exists (l => l.ID == item.ID)) || (item.itemType.ItemTypeID != 5)) {
+				if ((!player.keys.Exists (l => l.ID == item.ID)) || (item.itemType.ItemTypeID != (int)eItemType.Key)) {
 
-					if ((player.items.Count < 9) || (item.itemType.ItemTypeID == 5)) {
+					if ((player.items.Count < Player.MAXITEMS) || (item.itemType.ItemTypeID == (int)eItemType.Key)) {
 						player.inventory.Add (item);
 
 						drops.Remove (item);

@@ -30,7 +30,7 @@ namespace IxreNix
 			{
 				if (gameCore.player.HP < gameCore.player.MaxHP)
 				{ 
-					if (gameCore.player.items.Exists(l => l.ID == 11 || l.ID == 13))
+					if (gameCore.player.items.Exists(l => l.ID == (int)eItem.RedRing || l.ID == (int)eItem.ElisRing))
 					{ 
 						// Dice.d4()-1 gives 0 to 3 per tick; the HP setter keeps HP at or below
 						// MaxHP.
@@ -40,7 +40,7 @@ namespace IxreNix
 				if (gameCore.player.MP < gameCore.player.MaxMP)
 				{
 					// Item 13 counts for both checks, so it restores HP and MP together.
-					if (gameCore.player.items.Exists(l => l.ID == 12 || l.ID == 13))
+					if (gameCore.player.items.Exists(l => l.ID == (int)eItem.PurpleRing || l.ID == (int)eItem.ElisRing))
 					{
 						gameCore.player.MP += Dice.d4()-1;
 					}
@@ -621,7 +621,7 @@ namespace IxreNix
 
 						if (!gameCore.player.DungeonMaster)
 						{
-							if (gameCore.player.items.Exists(l => l.ID == 13))
+							if (gameCore.player.items.Exists(l => l.ID == (int)eItem.ElisRing))
 							{
 								// Holding item 13 at the inn finishes the game and marks the hero
 								// as DungeonMaster.

@@ -35,7 +35,7 @@ namespace IxreNix
                 // Gold ignores the saved id and value and always rolls a fresh level-1 amount.
                 case eItemType.Gold:
                     //14 GOLD ID
-                    return GenerateGold(false, 14, 1, p);
+                    return GenerateGold(false, (int)eItem.Gold, 1, p);
                 default:
                     return GenerateItem((int)item, p);
             }

@@ -171,32 +171,32 @@ namespace IxreNix
 
             // Equipment slots are matched by their saved Uids against the rebuilt inventory;
             // allEquip indices are 0 head, 1 body, 2 right hand, 3 left hand.
-            Item item = gc.player.inventory.Find(i => i.Uid == equipment[1]);
+            Item item = gc.player.inventory.Find(i => i.Uid == equipment[(int)eEquip.Body]);
             if (item != null)
             {
                 gc.player.equip.Body = (Armor)item;
-                gc.player.equip.allEquip[1] = item;
+                gc.player.equip.allEquip[(int)eEquip.Body] = item;
             }
 
-            item = gc.player.inventory.Find(i => i.Uid == equipment[0]);
+            item = gc.player.inventory.Find(i => i.Uid == equipment[(int)eEquip.Head]);
             if (item != null)
             {
                 gc.player.equip.Head = (Helmet)item;
-                gc.player.equip.allEquip[0] = item;
+                gc.player.equip.allEquip[(int)eEquip.Head] = item;
             }
 
-            item = gc.player.inventory.Find(i => i.Uid == equipment[3]);
+            item = gc.player.inventory.Find(i => i.Uid == equipment[(int)eEquip.LeftHand]);
             if (item != null)
             {
                 gc.player.equip.LeftHand = (Shield)item;
-                gc.player.equip.allEquip[3] = item;
+                gc.player.equip.allEquip[(int)eEquip.LeftHand] = item;
             }
 
-            item = gc.player.inventory.Find(i => i.Uid == equipment[2]);
+            item = gc.player.inventory.Find(i => i.Uid == equipment[(int)eEquip.RightHand]);
             if (item != null)
             {
                 gc.player.equip.RightHand = (Weapon)item;
-                gc.player.equip.allEquip[2] = item;
+                gc.player.equip.allEquip[(int)eEquip.RightHand] = item;
             }
         }
 

@@ -29,9 +29,7 @@ namespace DungeonMaster {
 			base.OnCreate (bundle);
 			SetFullScreen();
 			
-			var Content = this.Assets;
-
-			g = new Dungeon (Content);
+			g = new Dungeon (Assets);
 			g.a1 = this;
 			// The game's view is fetched from its services; it must exist before Run starts
 			// drawing.

@@ -84,7 +84,7 @@ namespace DungeonMaster
             gameCore = new GameCore(assets);
 
             // The log file goes to the public Downloads folder on external storage.
-            string DownloadFolder = (string)Android.OS.Environment.
+            string DownloadFolder = Android.OS.Environment.
             GetExternalStoragePublicDirectory(Android.OS.Environment.DirectoryDownloads).AbsolutePath;
             gameCore.log = new GameLog(DownloadFolder);
 

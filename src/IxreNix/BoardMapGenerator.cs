@@ -223,7 +223,7 @@ namespace IxreNix
             // With a 10x10 grid, w and h are 20, so 50 candidates and braid 0.1 knocks down 5
             // walls.
             int numberToKnock = w * h / 8;
-            int toKnock = (int)(f*(float)numberToKnock);
+            int toKnock = (int)(f*numberToKnock);
 
             while (toKnock > 0)
             {
@@ -367,8 +367,7 @@ namespace IxreNix
                         Math.Abs(target.Y - bem.worldMapPosition.Y) > 6)
                     {
                         BoardPathFinderDijkstraCompact bpfdCompact = new BoardPathFinderDijkstraCompact(boardManager);
-                        movement = bpfdCompact.DoIt(bem);
-                        return movement;
+                        return bpfdCompact.DoIt(bem);
                     }
                 }
                 BoardPathFinderDijkstra bpfd = new BoardPathFinderDijkstra(boardManager);

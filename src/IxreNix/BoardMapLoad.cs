@@ -27,9 +27,7 @@ namespace IxreNix
         {
             // Expects "x y map", for example "3 5 7" gives a location of (3,5) leading to map 7.
             var temp = o.Trim().Split(' ').ToList().ConvertAll(x => Convert.ToInt32(x)).ToList();
-            var r = new MapTransition { location = new Pair<int, int>(temp[0], temp[1]), map = temp[2] };
-
-            return r;
+            return new MapTransition { location = new Pair<int, int>(temp[0], temp[1]), map = temp[2] };
         }
 
         private enum FieldName { NONE, NAME, ORIGIN, TRANSITION, LEVEL, NUMBEROFENEMIES, ENEMIES, 
@@ -341,9 +339,7 @@ namespace IxreNix
         {
             // Expects "x y id", with the same layout as a transition line.
             var temp = o.Trim().Split(' ').ToList().ConvertAll(x => Convert.ToInt32(x)).ToList();
-            var r = new Lock { posicao = new Pair<int, int>(temp[0], temp[1]), LockID = temp[2] };
-
-            return r;
+            return new Lock { posicao = new Pair<int, int>(temp[0], temp[1]), LockID = temp[2] };
         }
 
         private static void LoadContentSPAWN(String content)

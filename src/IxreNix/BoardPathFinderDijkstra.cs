@@ -192,7 +192,7 @@ namespace IxreNix
 
 			if (bem2.Map == (int)MapsNome.Room)
 				foreach (var	b in boardManager.colliders.Where(b => b.Map == bem2.Map && !b.isPlayer && bem2.Map == (int)MapsNome.Room && b.Type == BoardElementType.Openable && b.Type != BoardElementType.Enemy && b.Type != BoardElementType.Boss))
-					r |= (!bem2.SamePosition(b) && bem2.Square().Intersects(b.Square()) ? true : false);
+					r |= !bem2.SamePosition(b) && bem2.Square().Intersects(b.Square());
 
 			return (r);
 		}

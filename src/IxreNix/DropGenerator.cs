@@ -139,7 +139,7 @@ namespace IxreNix
                         case 5: return eItem.GreatArmor1;
                         default: return eItem.BroadSword1;
                     }
-                default: return eItem.Staff; ;
+                default: return eItem.Staff;
             }
         }
 

@@ -34,11 +34,10 @@ namespace IxreNix
             if (other == null)
                 return 1;
 
-            Item ho = (Item)other;
             // Example: a Dagger weapon scores -40 + -3 = -43 and a Robe armor scores -70 + -1 =
             // -71, so the Robe sorts first.
-            int vht2 = ItemTypeValue(ho) + ItemValue(ho);
-            return ItemTypeValue(this) + ItemValue(this) - vht2;
+            int otherWeight = ItemTypeValue(other) + ItemValue(other);
+            return ItemTypeValue(this) + ItemValue(this) - otherWeight;
         }
 
         /// <summary>

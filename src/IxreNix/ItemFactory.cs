@@ -140,8 +140,7 @@ namespace IxreNix
 
         public static Item GenerateItem(int id, Pair<int, int> pos)
         {
-            Item it = GenerateItemBase(id, pos);
-            return it;
+            return GenerateItemBase(id, pos);
         }
     }
 }

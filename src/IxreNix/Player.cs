@@ -94,8 +94,8 @@ namespace IxreNix
         /// </summary>
         public void SetupNewPlayer(int index, string name, int color)
         {
-            ClassMetadata c = GameContent.classes[(int)index];
-            LevelMetadata lm = GameContent.classes[(int)index].levels.Find(l => l.LevelMetadataID == 1);
+            ClassMetadata c = GameContent.classes[index];
+            LevelMetadata lm = GameContent.classes[index].levels.Find(l => l.LevelMetadataID == 1);
             int MaxHP = Dice.ResolveDice(lm.MaxHP);
             int Lvl = lm.LevelMetadataID;
             int gold = Convert.ToInt32(Dice.ResolveDice(c.Gold));
@@ -112,8 +112,8 @@ namespace IxreNix
             Alive = true;
             AmuletIDCast = -1;
             Level = level;
-            ClassMetadata c = GameContent.classes[(int)index];
-            LevelMetadata lm = GameContent.classes[(int)index].levels.Find(l => l.LevelMetadataID == Level);
+            ClassMetadata c = GameContent.classes[index];
+            LevelMetadata lm = GameContent.classes[index].levels.Find(l => l.LevelMetadataID == Level);
             ClassID = c.ClassMetadataID;
             board.graphicMetadata.Size = new Pair<int, int>(c.boardMetadata.Size);
             board.graphicMetadata.Speed = c.boardMetadata.Speed;
@@ -132,8 +132,8 @@ namespace IxreNix
             XP = xp;
             Gold = gold;
             NextLevelXP = lm.NextLevelXP;
-            BaseAttack = GameContent.classes[(int)index].BaseAttack;
-            BaseDefense = GameContent.classes[(int)index].BaseDefense;
+            BaseAttack = GameContent.classes[index].BaseAttack;
+            BaseDefense = GameContent.classes[index].BaseDefense;
             Attack = BaseAttack;
             Defense = BaseDefense;
             this.DungeonMaster = dm;
@@ -219,7 +219,7 @@ namespace IxreNix
             if (ClassID < GameContent.classes.Count)
             {
                 int NextLevel = Level + 1;
-                LevelMetadata lm = GameContent.classes[(int)ClassID].levels.Find(l => l.LevelMetadataID == NextLevel);
+                LevelMetadata lm = GameContent.classes[ClassID].levels.Find(l => l.LevelMetadataID == NextLevel);
                 if (lm != null)
                 {
                     Level++;

@@ -422,7 +422,7 @@ namespace LandeLix
 				ItemMetadata iMetadata = GameContent.dItemsMetadata[ItemID];
 				ItemType iType = GameContent.dItemTypes[iMetadata.ItemTypeID];
 
-				int price = (int)(gameCore.shop.inventory[gameCore.SelectedShopItem].Value);
+				int price = gameCore.shop.inventory[gameCore.SelectedShopItem].Value;
 
 				teletype.DrawStringGrid("ITEM", new Vector2(10,3), 1, eMSXColor.white, false);
 				bordertype.Draw(new Pair<int,int>(9, 4), new Pair<int,int>(7,2), true);

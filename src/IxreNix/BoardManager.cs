@@ -154,26 +154,26 @@ namespace IxreNix
 
         private Pair<int, int> ProbeUp(BoardElementMobile bem)
         {
-            Pair<int, int> pBelow = (Pair<int, int>)bem.worldMapPosition.Clone();
+            Pair<int, int> pAbove = (Pair<int, int>)bem.worldMapPosition.Clone();
             Pair<int, int> pSize = (Pair<int, int>)bem.graphicMetadata.Size.Clone();
-            pBelow.Y -= pSize.Y;
-            BoardElementMobile beBelow = new BoardElementMobile();
-            beBelow.worldMapPosition = pBelow;
-            beBelow.graphicMetadata.Size = pSize;
-            if (pBelow.Y < 0 || map.BlockedSquare(beBelow)) return null;
-            return pBelow;
+            pAbove.Y -= pSize.Y;
+            BoardElementMobile beAbove = new BoardElementMobile();
+            beAbove.worldMapPosition = pAbove;
+            beAbove.graphicMetadata.Size = pSize;
+            if (pAbove.Y < 0 || map.BlockedSquare(beAbove)) return null;
+            return pAbove;
         }
 
         private Pair<int, int> ProbeRight(BoardElementMobile bem)
         {
-            Pair<int, int> pBelow = (Pair<int, int>)bem.worldMapPosition.Clone();
+            Pair<int, int> pRight = (Pair<int, int>)bem.worldMapPosition.Clone();
             Pair<int, int> pSize = (Pair<int, int>)bem.graphicMetadata.Size.Clone();
-            pBelow.X += pSize.X;
-            BoardElementMobile beBelow = new BoardElementMobile();
-            beBelow.worldMapPosition = pBelow;
-            beBelow.graphicMetadata.Size = pSize;
-            if ((pBelow.X + pSize.X) > (map.mapWidth - 1) || map.BlockedSquare(beBelow)) return null;
-            return pBelow;
+            pRight.X += pSize.X;
+            BoardElementMobile beRight = new BoardElementMobile();
+            beRight.worldMapPosition = pRight;
+            beRight.graphicMetadata.Size = pSize;
+            if ((pRight.X + pSize.X) > (map.mapWidth - 1) || map.BlockedSquare(beRight)) return null;
+            return pRight;
         }
 
         public bool SurroundingTransition(BoardElementMobile bem)

@@ -241,7 +241,7 @@ namespace IxreNix
 
                     if (auxTMCount >= tm.translateDimensions.X)
                     {
-                        tm.blocks2.Add(auxTMID, auxTMBlock);
+                        tm.blocks.Add(auxTMID, auxTMBlock);
                     }
                 }
                 else // trata-se do identificador

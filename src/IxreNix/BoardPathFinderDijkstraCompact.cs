@@ -140,10 +140,10 @@ namespace IxreNix
 
 		private	void	SeekUp(BoardElementMobile bem2)
 		{
-			Pair<int, int>	v4 = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y);
+			Pair<int, int>	pCurrent = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y);
 			// Up may leave only cells with code 0 or 11, and may enter only the codes listed
 			// below.
-			if (boardManager.map.compactTiles[v4.Y][v4.X] != 0 && boardManager.map.compactTiles[v4.Y][v4.X] != 11)
+			if (boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 0 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 11)
 				return ;
 
 			Pair<int, int>	pUp = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y - 1);
@@ -170,15 +170,15 @@ namespace IxreNix
 
 		private	void	SeekDown(BoardElementMobile bem2)
 		{
-			Pair<int, int>	v1 = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y);
+			Pair<int, int>	pCurrent = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y);
 			// Down may leave from a wider set of codes than it may enter: only 0 or 11 can be
 			// entered.
-			if (boardManager.map.compactTiles[v1.Y][v1.X] != 0 && boardManager.map.compactTiles[v1.Y][v1.X] != 11 &&
-				boardManager.map.compactTiles[v1.Y][v1.X] != 3 && boardManager.map.compactTiles[v1.Y][v1.X] != 4 &&
-				boardManager.map.compactTiles[v1.Y][v1.X] != 6 && boardManager.map.compactTiles[v1.Y][v1.X] != 7 &&
-				boardManager.map.compactTiles[v1.Y][v1.X] != 8 && boardManager.map.compactTiles[v1.Y][v1.X] != 9 &&
-				boardManager.map.compactTiles[v1.Y][v1.X] != 10 && boardManager.map.compactTiles[v1.Y][v1.X] != 13 &&
-				boardManager.map.compactTiles[v1.Y][v1.X] != 14 && boardManager.map.compactTiles[v1.Y][v1.X] != 16)
+			if (boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 0 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 11 &&
+				boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 3 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 4 &&
+				boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 6 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 7 &&
+				boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 8 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 9 &&
+				boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 10 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 13 &&
+				boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 14 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 16)
 				return ;
 
 			Pair<int, int>	pDown = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y + 1);
@@ -195,9 +195,9 @@ namespace IxreNix
 
 		private	void	SeekLeft(BoardElementMobile bem2)
 		{
-			Pair<int, int>	v2 = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y);
+			Pair<int, int>	pCurrent = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y);
 			// Horizontal moves both leave and enter only cells with code 0, 12 or 16.
-			if (boardManager.map.compactTiles[v2.Y][v2.X] != 0 && boardManager.map.compactTiles[v2.Y][v2.X] != 12 && boardManager.map.compactTiles[v2.Y][v2.X] != 16)
+			if (boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 0 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 12 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 16)
 				return ;
 
 			Pair<int, int>	pLeft = new Pair<int, int>(passoAtual.posicao.X - 1, passoAtual.posicao.Y);
@@ -214,8 +214,8 @@ namespace IxreNix
 
 		private	void	SeekRight(BoardElementMobile bem2)
 		{
-			Pair<int, int>	v2 = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y);
-			if (boardManager.map.compactTiles[v2.Y][v2.X] != 0 && boardManager.map.compactTiles[v2.Y][v2.X] != 12 && boardManager.map.compactTiles[v2.Y][v2.X] != 16)
+			Pair<int, int>	pCurrent = new Pair<int, int>(passoAtual.posicao.X, passoAtual.posicao.Y);
+			if (boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 0 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 12 && boardManager.map.compactTiles[pCurrent.Y][pCurrent.X] != 16)
 				return ;
 
 			Pair<int, int>	pRight = new Pair<int, int>(passoAtual.posicao.X + 1, passoAtual.posicao.Y);

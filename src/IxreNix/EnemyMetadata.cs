@@ -81,12 +81,12 @@ namespace IxreNix
 		/// </summary>
 		private int ResolveMaxHP(int level)
 		{
-			int accLevel = 0;
+			int maxHP = 0;
 			for (int i = 0; i < level + 1; i++)
 			{
-				accLevel += Dice.d6() + 1;
+				maxHP += Dice.d6() + 1;
 			}
-			return accLevel;
+			return maxHP;
 		}
 	}
 }

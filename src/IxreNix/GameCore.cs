@@ -979,13 +979,13 @@ namespace IxreNix
 			//after map transition and talk
 			//check if behind previous quest status
 			foreach (var q1 in quests.Where (quest => !quest.Complete)) {
-				var questCombatTransition = q1.questTrasitions.Find (
+				var questTransition = q1.questTrasitions.Find (
 					qt => (qt.Entity == "QUEST") && (qt.QuestStatus == q1.Status)
 				);
 
-				if (questCombatTransition != null) {
+				if (questTransition != null) {
 					// A quest advances once another quest has reached the required status.
-					if (quests.Exists (q => q.QuestID == questCombatTransition.EntityId && q.Status == questCombatTransition.EntityStatus)) {
+					if (quests.Exists (q => q.QuestID == questTransition.EntityId && q.Status == questTransition.EntityStatus)) {
 						QuestUp (q1);	
 					}
 				}

@@ -240,14 +240,14 @@ namespace IxreNix
         {
             // A keyed lock can only be worn down while the hero holds an item whose ID matches
             // LockID.
-            bool els = true;
+            bool canWearDown = true;
             if (o.type == OpenableType.KeyLock)
             {
-                els = inventory.Exists(l => l.ID == o.LockID);
+                canWearDown = inventory.Exists(l => l.ID == o.LockID);
             }
             // Only a roll of 12 on the d12 counts, so each hit has a 1 in 12 chance to reduce
             // hits.
-            if (els && Dice.d12() > (12-1)) o.hits--;
+            if (canWearDown && Dice.d12() > (12-1)) o.hits--;
             // A lock that starts at 0 hits is already open before any roll; lowering hits below
             // zero means this never returns true.
             return o.hits == 0;

@@ -9,7 +9,7 @@ namespace IxreNix
     public class TranslateMap
     {
         public Pair<int, int> translateDimensions = new Pair<int, int>();
-        public Dictionary<int, List<List<int>>> blocks2 = new Dictionary<int, List<List<int>>>();
+        public Dictionary<int, List<List<int>>> blocks = new Dictionary<int, List<List<int>>>();
 
         public List<List<int>> Translate(List<List<int>> compact)
         {
@@ -20,7 +20,7 @@ namespace IxreNix
                 {
                     List<int> row = new List<int>();
                     foreach (int code in compactRow)
-                        row.AddRange(blocks2[code][r]);
+                        row.AddRange(blocks[code][r]);
                     tiles.Add(row);
                 }
             }

@@ -30,7 +30,7 @@ namespace DungeonMaster {
 			SetFullScreen();
 			
 			g = new Dungeon (Assets);
-			g.a1 = this;
+			g.activity = this;
 			// The game's view is fetched from its services; it must exist before Run starts
 			// drawing.
 			SetContentView ((View)g.Services.GetService (typeof (View)));

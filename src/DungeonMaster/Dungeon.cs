@@ -27,7 +27,7 @@ namespace DungeonMaster
     {
 
         //for Ad
-        public Activity1 a1;
+        public Activity1 activity;
 
         GraphicsDeviceManager graphics;
         SpriteBatch spriteBatch;
@@ -1097,13 +1097,13 @@ namespace DungeonMaster
             be.worldMapPosition = new Pair<int, int>(target.X - 1 < 0 ? 0 : target.X - 1, target.Y - 1 < 0 ? 0 : target.Y - 1);
             be.graphicMetadata.Size = new Pair<int, int>(3, 3);
 
-            Openable openable1 = gameCore.openables.Find(
+            Openable openable = gameCore.openables.Find(
                         l => l.board.Square().Intersects(be.Square()) &&
                         l.type == OpenableType.Chest
                         );
-            if (openable1 != null)
+            if (openable != null)
             {
-                return (Pair<int, int>)openable1.board.worldMapPosition.Clone();
+                return (Pair<int, int>)openable.board.worldMapPosition.Clone();
             }
             else
                 return null;
@@ -1120,11 +1120,11 @@ namespace DungeonMaster
             be.worldMapPosition = new Pair<int, int>(target.X - 1 < 0 ? 0 : target.X - 1, target.Y - 1 < 0 ? 0 : target.Y - 1);
             be.graphicMetadata.Size = new Pair<int, int>(3, 3);
 
-            Enemy enemy1 = gameCore.enemies.Find(
+            Enemy enemy = gameCore.enemies.Find(
                         l => l.board.Square().Intersects(be.Square()));
-            if (enemy1 != null)
+            if (enemy != null)
             {
-                return enemy1.board.worldMapPosition;
+                return enemy.board.worldMapPosition;
             }
             else
                 return null;
@@ -1310,14 +1310,14 @@ namespace DungeonMaster
 
 
         /// <summary>
-        /// Opens the page in an outside viewer through an ACTION_VIEW intent. a1 must be set first,
+        /// Opens the page in an outside viewer through an ACTION_VIEW intent. activity must be set first,
         /// because the constructor does not set it.
         /// </summary>
         public void AdWebPage()
         {
             var uri = Android.Net.Uri.Parse ("http://arcade-homepage.example/");
             var intent = new Intent (Intent.ActionView, uri);
-            a1.StartActivity (intent);
+            activity.StartActivity (intent);
         }
 
 

@@ -52,7 +52,7 @@ namespace LandeLix
         /// <summary>
         /// List that contains different colored player texture.
         /// </summary>
-        private List<Texture2D> spritePlayer1 = new List<Texture2D>();
+        private List<Texture2D> spritePlayer = new List<Texture2D>();
 
         /// <summary>
         /// Rectangle for Heal Button.
@@ -140,9 +140,9 @@ namespace LandeLix
 
             // The list order blue, green, red must match the indices returned by
             // ColorHelper.GetSpriteIndex, because DrawPlayer indexes this list with that value.
-            spritePlayer1.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargeblue.png"));
-            spritePlayer1.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargegreen.png"));
-            spritePlayer1.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargered.png"));
+            spritePlayer.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargeblue.png"));
+            spritePlayer.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargegreen.png"));
+            spritePlayer.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargered.png"));
 
             spriteOverlay = TextureHelper.GeraTextura(@"Content/Interface/overlay.png");
 
@@ -350,13 +350,13 @@ namespace LandeLix
             // The rows are 68 pixels apart, so cycle 0 (row 6) starts at y 408.
             int multy = translateCycle() * 68;
 
-            // The hero's board colour selects which coloured sheet in spritePlayer1 is drawn.
+            // The hero's board colour selects which coloured sheet in spritePlayer is drawn.
             int colorId = ColorHelper.GetSpriteIndex((eMSXColor)gameCore.player.board.graphicMetadata.Color);
 
             // A tileset tile is drawn first as a backdrop, and the hero is drawn over it at the
             // same spot.
             SpriteBatch.Draw(spriteTileset, ResolutionHelper.virtualRect(new Vector2(224, 16), 65, 67), new XnaRectangle(1, 1, 16, 16), Color.White);
-            SpriteBatch.Draw(spritePlayer1[colorId], ResolutionHelper.virtualRect(new Vector2(224, 16), 64, 64), new XnaRectangle(multx, multy, 66, 66), Color.White);
+            SpriteBatch.Draw(spritePlayer[colorId], ResolutionHelper.virtualRect(new Vector2(224, 16), 64, 64), new XnaRectangle(multx, multy, 66, 66), Color.White);
         }
 
         /// <summary>

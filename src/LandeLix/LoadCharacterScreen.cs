@@ -52,7 +52,7 @@ namespace LandeLix
         /// <summary>
         /// List that contains different colored player texture.
         /// </summary>
-        private List<Texture2D> spritePlayer1 = new List<Texture2D>();
+        private List<Texture2D> spritePlayer = new List<Texture2D>();
 
         /// <summary>
         /// Rectangle for Up Button.
@@ -131,9 +131,9 @@ namespace LandeLix
         {
             spriteTileset = TextureHelper.GeraTextura(@"Content/bitmaps/map.png");
 
-            spritePlayer1.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargeblue.png"));
-            spritePlayer1.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargegreen.png"));
-            spritePlayer1.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargered.png"));
+            spritePlayer.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargeblue.png"));
+            spritePlayer.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargegreen.png"));
+            spritePlayer.Add(TextureHelper.GeraTextura(@"Content/bitmaps/playerslargered.png"));
 
             spriteOverlay = TextureHelper.GeraTextura(@"Content/Interface/overlay.png");
 
@@ -397,7 +397,7 @@ namespace LandeLix
             // CharacterScreen.
             int colorId = ColorHelper.GetSpriteIndex((eMSXColor)players[index].board.graphicMetadata.Color);
 
-            SpriteBatch.Draw(spritePlayer1[colorId], ResolutionHelper.virtualRect(new Vector2(64, 144), 64, 64), new XnaRectangle(multx, multy, 66, 66), Color.White);
+            SpriteBatch.Draw(spritePlayer[colorId], ResolutionHelper.virtualRect(new Vector2(64, 144), 64, 64), new XnaRectangle(multx, multy, 66, 66), Color.White);
         }
 
         /// <summary>

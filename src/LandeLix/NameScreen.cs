@@ -79,10 +79,10 @@ namespace LandeLix
         string chars = "ABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789 -+";
         int charLenght = 39;
         /// <summary>
-        /// Despite the name, this is the number of columns per grid row; index % charHeight gives
-        /// the column and index / charHeight gives the row.
+        /// The number of columns per grid row; index % charColumns gives the column and index /
+        /// charColumns gives the row.
         /// </summary>
-        int charHeight = 13;
+        int charColumns = 13;
         public string Name = string.Empty;
         #endregion
 
@@ -204,12 +204,12 @@ namespace LandeLix
 
             if (rectArrowUp.Contains(mp.X, mp.Y))
             {
-                // The grid has 13 columns (charHeight) and 39 cells, so three rows. Moving up from
+                // The grid has 13 columns (charColumns) and 39 cells, so three rows. Moving up from
                 // the top row goes negative and is undone, leaving the cursor where it was: index
                 // 5 becomes -8, then back to 5.
-                index -= charHeight;
+                index -= charColumns;
                 index = index < 0 ? 
-                    index + charHeight : 
+                    index + charColumns : 
                     index;
             }
         }
@@ -222,9 +222,9 @@ namespace LandeLix
             {
                 // Moving down from the last row passes index 38 and is undone, leaving the cursor
                 // in place: index 30 becomes 43, then back to 30.
-                index += charHeight;
+                index += charColumns;
                 index = index > charLenght - 1 ? 
-                    index - charHeight :
+                    index - charColumns :
                     index;
             }
         }
@@ -363,8 +363,8 @@ namespace LandeLix
 
             //Desenha seletor de nome.
             bordertype.Draw(new Pair<int, int>(
-                pivotChar.X + (index % charHeight) * 2,
-                pivotChar.Y + (index / charHeight) * 2),
+                pivotChar.X + (index % charColumns) * 2,
+                pivotChar.Y + (index / charColumns) * 2),
                 new Pair<int, int>(2, 2),
                 false,
                 eMSXColor.white,
@@ -376,8 +376,8 @@ namespace LandeLix
                 teletype.DrawStringGrid(
                     chars[i].ToString(),
                     new Vector2(
-                    pivotChar.X + 1 + ((i % charHeight) * 2),
-                    pivotChar.Y + 1 + ((i / charHeight) * 2)),
+                    pivotChar.X + 1 + ((i % charColumns) * 2),
+                    pivotChar.Y + 1 + ((i / charColumns) * 2)),
                     1, eMSXColor.white, false);
             }
             // Finaliza lote de desenho.

@@ -115,7 +115,7 @@ namespace LandeLix
 			int y = gameCore.overlayManager.overlays.Count(l => l.position == OverlayPosition.TopLeft) - 1;
 			int z = gameCore.overlayManager.overlays.Count(l => l.position == OverlayPosition.TopRight) - 1;
 
-			Point position2 = ResolutionHelper.virtualPositionAspectRatio(Arrow.TilePosition);
+			Point tapPosition = ResolutionHelper.virtualPositionAspectRatio(Arrow.TilePosition);
 
 			foreach (var icon in gameCore.overlayManager.overlays.Where(l=>l.Active))
 			{
@@ -142,7 +142,7 @@ namespace LandeLix
 				
 				Rectangle iconRec = new Rectangle(pair.X, pair.Y, icon.board.graphicMetadata.Size.X / 2, icon.board.graphicMetadata.Size.Y / 2);
 
-				if (iconRec.Contains(position2.X, position2.Y))
+				if (iconRec.Contains(tapPosition.X, tapPosition.Y))
 				{
 					Arrow.LeftClick = icon.Active = false;
 				}
@@ -156,14 +156,14 @@ namespace LandeLix
 			if (itemCount > 0)
 			{
 				Pair<int, int> startBox1 = new Pair<int, int>(6, 1);
-				Point position2 = ResolutionHelper.virtualPositionAspectRatio(Arrow.TilePosition);
+				Point tapPosition = ResolutionHelper.virtualPositionAspectRatio(Arrow.TilePosition);
 
 				for (int i = 0; i < itemCount; i++)
 				{
 					Pair<int, int> iPos = new Pair<int, int>(1 + startBox1.X + (i % 3) * 4, 1 + startBox1.Y + (i / 3) * 4);
 					Rectangle itemRec = new Rectangle(iPos.X, iPos.Y, 4, 4);
 
-					if (itemRec.Contains(position2.X, position2.Y))
+					if (itemRec.Contains(tapPosition.X, tapPosition.Y))
 					{
 						Arrow.LeftClick=false;
 						gameCore.overlayManager.bViewUse = false;
@@ -181,14 +181,14 @@ namespace LandeLix
 			if (itemCount > 0)
 			{
 				Pair<int, int> startBox1 = new Pair<int, int>(6, 1);
-				Point position2 = ResolutionHelper.virtualPositionAspectRatio(Arrow.TilePosition);
+				Point tapPosition = ResolutionHelper.virtualPositionAspectRatio(Arrow.TilePosition);
 
 				for (int i = 0; i < itemCount; i++)
 				{
 					Pair<int, int> iPos = new Pair<int, int>(1 + startBox1.X + (i % 3) * 4, 1 + startBox1.Y + (i / 3) * 4);
 					Rectangle itemRec = new Rectangle(iPos.X, iPos.Y, 4, 4);
 
-					if (itemRec.Contains(position2.X, position2.Y))
+					if (itemRec.Contains(tapPosition.X, tapPosition.Y))
 					{
 						Arrow.LeftClick = false;
 						gameCore.DropItem(i);

@@ -62,15 +62,15 @@ namespace IxreNix
 		{
 			int itemMenu = (int)parameters[0];
 			bool lore = (bool)parameters[1];
-			bool isSoundPlaying = (bool)parameters[2];
-			bool playerBackup = (bool)parameters[3];
+			bool transitionStarted = (bool)parameters[2];
+			bool splashDone = (bool)parameters[3];
 			bool skip = (bool)parameters[4];
-			bool startGame = (bool)parameters[5];
+			bool nameDone = (bool)parameters[5];
 			bool continueGame = (bool)parameters[6];
-			bool deleteplayer = (bool)parameters[7];
-			int particleCreationTimeInSeconds = (int)parameters[8];
-			bool isPlayerMoving = (bool)parameters[9];
-			bool isTouchDragging = (bool)parameters[10];
+			bool quit = (bool)parameters[7];
+			int pickedColor = (int)parameters[8];
+			bool loadDone = (bool)parameters[9];
+			bool loadDelete = (bool)parameters[10];
 
 			menuStatus = itemMenu;
 			// Snapshot taken before the switch, so the state actions run only when this call
@@ -80,7 +80,7 @@ namespace IxreNix
 			{
 
 				case GameScreenplayStatus.Splash:
-					if (playerBackup)
+					if (splashDone)
 					{
 						gameStatus = GameScreenplayStatus.Start;
 					}
@@ -98,7 +98,7 @@ namespace IxreNix
 					gameStatus = GameScreenplayStatus.InnTransition;
 					break;
 				case GameScreenplayStatus.InnTransition:
-					if (!isSoundPlaying)
+					if (!transitionStarted)
 					{
 						gameStatus = GameScreenplayStatus.InnTransitionEnd;
 					}
@@ -134,14 +134,14 @@ namespace IxreNix
 					gameStatus = GameScreenplayStatus.MapAction;
 					break;
 				case GameScreenplayStatus.SetName:
-					if (startGame)
+					if (nameDone)
 					{
 						gameStatus = GameScreenplayStatus.SetColor;
 					}
 					break;
 				case GameScreenplayStatus.SetColor:
-					// A nonzero particle time is the signal that a colour has been picked.
-					if (particleCreationTimeInSeconds != 0)
+					// A nonzero colour is the signal that a colour has been picked.
+					if (pickedColor != 0)
 					{
 						gameStatus = GameScreenplayStatus.ClassMenu;
 					}
@@ -156,10 +156,10 @@ namespace IxreNix
 					gameStatus = GameScreenplayStatus.CharacterScreen;
 					break;
 				case GameScreenplayStatus.LoadScreen:
-					// A touch on the load list: a drag opens delete, a tap loads.
-					if (isPlayerMoving)
+					// The load screen is done: with its delete button it opens delete, else it loads.
+					if (loadDone)
 					{
-						if (isTouchDragging)
+						if (loadDelete)
 						{
 							gameStatus = GameScreenplayStatus.DeleteMenu;
 						}
@@ -183,7 +183,7 @@ namespace IxreNix
 					gameStatus = GameScreenplayStatus.StartMenu;
 					break;
 				case GameScreenplayStatus.CharacterScreen:
-					if (deleteplayer)
+					if (quit)
 					{
 						// The hero is saved before Init clears Name and the picked values.
 						gameCore.SavePlayer();
@@ -236,7 +236,7 @@ namespace IxreNix
 					gameStatus = GameScreenplayStatus.MapTransitionMiddle2;
 					break;
 				case GameScreenplayStatus.MapTransitionMiddle2:
-					if (!isSoundPlaying)
+					if (!transitionStarted)
 					{
 						gameStatus = GameScreenplayStatus.MapTransitionEnd;
 					}

@@ -324,29 +324,29 @@ namespace IxreNix
         /// <summary>
         /// Salva o Enemy ou Enemys.
         /// </summary>
-        public void SalvaEnemyBackup(List<EnemyBackupData> pid)
+        public void SalvaEnemyBackup(List<EnemyBackupData> enemies)
         {   
-            foreach (EnemyBackupData l in pid)
+            foreach (EnemyBackupData l in enemies)
                 this.Salva<EnemyBackupData>(l);
         }
 
         /// <summary>
         /// Salva o Openable que pode estar destruído ou aberto.
         /// </summary>
-        /// <param name="pid"></param>
-        public void SalvaOpenableBackup(List<OpenableBackupData> pid)
+        /// <param name="openables"></param>
+        public void SalvaOpenableBackup(List<OpenableBackupData> openables)
         {
-            foreach (OpenableBackupData l in pid)
+            foreach (OpenableBackupData l in openables)
                 this.Salva<OpenableBackupData>(l);
         }
 
         /// <summary>
         /// Salva os dados sobre o item.
         /// </summary>
-        /// <param name="pid"></param>
-        public void SalvaItemBackup(List<ItemBackupData> pid)
+        /// <param name="items"></param>
+        public void SalvaItemBackup(List<ItemBackupData> items)
         {
-            foreach (ItemBackupData l in pid)
+            foreach (ItemBackupData l in items)
                 this.Salva<ItemBackupData>(l);
         }
 

@@ -86,24 +86,24 @@ namespace IxreNix
                 return 1;
 
             int rolled = 0;
-            string[] sslq = strDice.Split(';');
-            foreach (var item in sslq)
+            string[] terms = strDice.Split(';');
+            foreach (var item in terms)
             {
                 int index = item.IndexOf('+');
-                string tempd = item;
+                string dice = item;
                 if (index != -1)
                 {
                     // Only the first '+' is honored; text after it must be a single integer.
                     rolled += Convert.ToInt32(item.Substring(index + 1));
-                    tempd = item.Substring(0, item.IndexOf('+'));
+                    dice = item.Substring(0, item.IndexOf('+'));
                 }
-                var index_d = tempd.IndexOf('d');
+                var index_d = dice.IndexOf('d');
                 int qtd = 1;
                 if (index_d > 0)
                 {
-                    qtd = Convert.ToInt32(tempd.Substring(0, index_d));
+                    qtd = Convert.ToInt32(dice.Substring(0, index_d));
                 }
-                int side = Convert.ToInt32(tempd.Substring(index_d + 1));
+                int side = Convert.ToInt32(dice.Substring(index_d + 1));
                 for (int i = 0; i < qtd; i++)
                 {
                     rolled += RollDice(side);

@@ -1151,7 +1151,7 @@ namespace DungeonMaster
                 {
 
                     gameCore.player.board.target.Dequeue();
-                    if (!gameCore.player.Act1 || gameCore.player.board.Surroundings[0].Item1 != BoardElementType.NPC
+                    if (!gameCore.player.Act1 || gameCore.player.board.Surroundings[(int)MDirection.Front].Item1 != BoardElementType.NPC
                         || !gameCore.boardManager.CheckTargetSurrounding(BoardElementType.NPC)
                         )
                         gameCore.player.board.target.Clear();

@@ -254,7 +254,7 @@ namespace IxreNix
             return colliders.Exists(bemComp => 
                                                 bemComp.Type == bet 
                                                 && 
-                                                bemComp.graphicMetadata.ID == bemPlayer.Surroundings[0].Item2 
+                                                bemComp.graphicMetadata.ID == bemPlayer.Surroundings[(int)MDirection.Front].Item2 
                                                 && 
                                                 new Rectangle(bemComp.worldMapPosition.X, bemComp.worldMapPosition.Y, 
                                                               bemComp.graphicMetadata.Size.X, bemPlayer.graphicMetadata.Size.Y).Intersects(rectangleTarget));

@@ -33,13 +33,13 @@ namespace IxreNix
         {
             Enemy hostile = new Enemy();
             isBoss = false;
-            if (p.board.Surroundings[0].Item1 == BoardElementType.Boss || p.board.Surroundings[0].Item1 == BoardElementType.Enemy)
+            if (p.board.Surroundings[(int)MDirection.Front].Item1 == BoardElementType.Boss || p.board.Surroundings[(int)MDirection.Front].Item1 == BoardElementType.Enemy)
             {
-                isBoss = p.board.Surroundings[0].Item1 == BoardElementType.Boss;
+                isBoss = p.board.Surroundings[(int)MDirection.Front].Item1 == BoardElementType.Boss;
                 if (isBoss)
-                    hostile = gc.bosses[p.board.Surroundings[0].Item2];
+                    hostile = gc.bosses[p.board.Surroundings[(int)MDirection.Front].Item2];
                 else
-                    hostile = gc.enemies[p.board.Surroundings[0].Item2];
+                    hostile = gc.enemies[p.board.Surroundings[(int)MDirection.Front].Item2];
             }
             return hostile;
         }
